@@ -1,0 +1,27 @@
+<Serializable()> _
+<System.Runtime.Serialization.DataContract> _
+<CLSCompliant(False)> _
+ Public Class LabelPrintListResp
+     Inherits CoreMessage
+
+
+     Public Sub New()
+         MyBase.New()
+     End Sub
+     Public Sub New(ByVal ErrCode As ErrorCode, ByVal ErrMsg As String)
+         MyBase.New(ErrCode, ErrMsg)
+
+     End Sub
+     ''' <summary>
+     ''' Both members are required on the wire. Nothing here ties PrintLabelCnt to
+     ''' PrintLabelList.Count.
+     ''' </summary>
+     <System.Runtime.Serialization.DataMember(IsRequired:=True, Order:=0)> _
+   Public PrintLabelList As List(Of LabelPrint)
+
+
+     <System.Runtime.Serialization.DataMember(IsRequired:=True, Order:=1)>
+     Public PrintLabelCnt As Integer
+
+
+ End Class
