@@ -593,8 +593,9 @@ Public Class CoreClientControl
                 End If
             End If
         Catch ex As Exception
-            ' If logoff or Close throws, Abort still releases the channel.
-            mCoreClient.Abort()
+            ' If logoff or Close throws, Abort still releases the channel. On Mono a client whose
+            ' channel never connected tries to connect again in Abort, and that throws too.
+            Try : mCoreClient.Abort() : Catch : End Try
         Finally
             ' After this the client is always Nothing, and the token is cleared below, until a new
             ' client is built.

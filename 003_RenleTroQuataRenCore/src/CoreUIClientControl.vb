@@ -223,7 +223,8 @@ Public Class CoreUIClientControl
 
 
         Catch ex As Exception
-            mUIComm.Abort()
+            ' On Mono a client whose channel never connected throws from Abort as well.
+            Try : mUIComm.Abort() : Catch : End Try
         Finally
             mUIComm = Nothing
         End Try

@@ -95,4 +95,52 @@ Public Interface ICoreService
     <OperationContract()>
     Function AssetMaster_GetByLoadDate(ByVal AuthToken As String, ByVal LoadDate As DateTime) As AssetListResp
 
+    ''' <summary>
+    ''' Retrieves the printer stations.
+    ''' </summary>
+    <OperationContract()>
+    Function StationMaster_GetAll(ByVal AuthToken As String) As StationMasterListResponse
+
+    ''' <summary>
+    ''' Updates a StationMaster record.
+    ''' </summary>
+    <OperationContract()>
+    Function StationMaster_Update(ByVal AuthToken As String, ByVal _StationMaster As StationMaster) As CoreResponse
+
+    ''' <summary>
+    ''' Adds a print label record.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_Insert(ByVal AuthToken As String, ByVal TheLabel As LabelPrint) As CoreResponse
+
+    ''' <summary>
+    ''' Updates a print label record.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_Update(ByVal AuthToken As String, ByVal TheLabel As LabelPrint) As CoreResponse
+
+    ''' <summary>
+    ''' Deletes the print label records of an asset.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_Delete(ByVal AuthToken As String, ByVal AssetId As String) As CoreResponse
+
+    ''' <summary>
+    ''' Retrieves the print labels with the given PrintLabel flag.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_GetByPrintLabel(ByVal AuthToken As String, ByVal _PrintLabel As Boolean) As LabelPrintListResp
+
+    ''' <summary>
+    ''' Retrieves the print labels with the given ReprintLabel flag.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_GetByReprintLabel(ByVal AuthToken As String, ByVal _RePrintLabel As Boolean) As LabelPrintListResp
+
+    ''' <summary>
+    ''' Retrieves the print labels of an asset.
+    ''' </summary>
+    <OperationContract()>
+    Function PrintLabel_GetByAssetId(ByVal AuthToken As String, ByVal _AssetId As String) As LabelPrintListResp
+
 End Interface

@@ -142,6 +142,9 @@ Imports RenleTro.RFID.EPCglobal.TDS
         ItemUnloaded = 10
         ItemLoadedError = 11
         ItemUnloadedError = 12
+        MasterCylinder = 13
+        LoadLoggedOff = 14
+        TagVerificationPrinted = 15
     End Enum
     ''' <summary>
     ''' Unknown and any undefined value give "?", which SetObsType maps back to Unknown. Every

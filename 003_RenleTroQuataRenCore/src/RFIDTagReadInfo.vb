@@ -70,6 +70,9 @@ Imports RenleTro.RFID.EPCglobal.TDS
     ''' An Integer here, while Observation keeps Portal as a string.
     ''' </summary>
     <DataMember(IsRequired:=False, Order:=11)> Public Portal As Integer
+    <DataMember(IsRequired:=False, Order:=12)> Public HN As String
+    <DataMember(IsRequired:=False, Order:=13)> Public Location As String
+    <DataMember(IsRequired:=False, Order:=14)> Public UserId As String
     ''' <summary>
     ''' RFID Tag ID (EPC)
     ''' </summary>
