@@ -306,7 +306,7 @@ Partial Public Class RenroVoCoreService
                         'Raise Event: transaction Received
                         '----------------------------
                         RaiseEvent ClientTransactionReceived(StationMaster, "Get GetDriveThruActivity")
-                        ' The Station argument is passed as the record id. The routine fills
+                        ' The Station argument names the station whose observations are read. The routine fills
                         ' the reply's existing list, which is why that list's Count can be
                         ' read right after.
                         result = _GetRFIDTagObsvInfoByRecordId(SQLConn, Station, reply.RFIDTagReadInfoList)

@@ -304,7 +304,7 @@ Cleanup:
 
                     ' The stored row only decides between update and insert. What gets written is
                     ' always the caller's _Asset, not tmpAsset.
-                    If bDone AndAlso tmpAsset IsNot Nothing AndAlso Not String.IsNullOrEmpty(tmpAsset.AssetId.Trim) Then
+                    If bDone AndAlso tmpAsset IsNot Nothing AndAlso Not String.IsNullOrEmpty(tmpAsset.AssetId?.Trim) Then
                         bDone = _Asset_Update(cmd, _Asset, sSQLErr)
                     Else
                         bDone = _Asset_Insert(cmd, _Asset, sSQLErr)
@@ -425,7 +425,7 @@ Cleanup:
                                 .RFIDEPC = "Unknown"
                                 .RFIDTID = ""
                                 .TagFilterValue = 0
-                                .TagType = QuataRen96.TagType.None
+                                .TagType = QuataRen96.TagType.Unknown
                                 .AssetId = "Unknown"
                                 .CreateDate = dtMinDate
                                 .LastSeenStation = ""

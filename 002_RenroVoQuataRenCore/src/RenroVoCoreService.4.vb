@@ -41,7 +41,7 @@ Partial Public Class RenroVoCoreService
                                      ",[ObsType] " & ",[UserId] " &
                                      ",[ErrorCode] " & ",[Code1]  " &
                                      " FROM [ObservationLog]  " &
-                                     " WHERE [RecordId] = @RecordId "
+                                     " WHERE [StationName] = @StationName "
 
                 SqlCmd.Parameters.AddWithValue("@StationName", Station)
 
@@ -68,7 +68,6 @@ Partial Public Class RenroVoCoreService
                         obs.UserId = SqlConnectionManager.GetStringValue(SqlRdr("UserId"), "", False)
                         obs.ErrorCode = SqlConnectionManager.GetIntegerValue(SqlRdr("ErrorCode"), -1)
                         obs.Code1 = SqlConnectionManager.GetStringValue(SqlRdr("Code1"), "", True)
-                        obs.PalletId = SqlConnectionManager.GetStringValue(SqlRdr("FirstName"), "Unknown", True)
 
                         RFIDTagReadInfoList.Add(obs)
 

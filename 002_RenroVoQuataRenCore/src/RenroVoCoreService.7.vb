@@ -94,7 +94,7 @@ Partial Public Class RenroVoCoreService
     ''' <summary>
     ''' Same shape and failure rules as _PrintLabel_GetByReprintLabel, but filtered on AssetId.
     ''' </summary>
-    Private Shared Function _PrintLabel_GetByAssetId(ByVal SqlConn As SqlConnection, _AssetId As Boolean, ByRef _PrintLabelLst As List(Of LabelPrint), ByRef ErrMsg As String) As Boolean
+    Private Shared Function _PrintLabel_GetByAssetId(ByVal SqlConn As SqlConnection, _AssetId As String, ByRef _PrintLabelLst As List(Of LabelPrint), ByRef ErrMsg As String) As Boolean
         Dim RetVal As Boolean = False
         Dim _PrintLabelItem As LabelPrint = Nothing
         Dim _PrintLabelList As List(Of LabelPrint) = Nothing

@@ -159,7 +159,10 @@ Partial Public Class RenroVoCoreService
     Friend Shared Function GetIP() As String
         ' OperationContext.Current exists only while a WCF operation is running, so this must be
         ' called from inside a service call.
-        Return TryCast(OperationContext.Current.IncomingMessageProperties(RemoteEndpointMessageProperty.Name), RemoteEndpointMessageProperty).Address
+        ' Mono's netTcp carries no remote-endpoint property; the address is then left empty.
+        Dim Prop As Object = Nothing
+        OperationContext.Current.IncomingMessageProperties.TryGetValue(RemoteEndpointMessageProperty.Name, Prop)
+        Return If(TryCast(Prop, RemoteEndpointMessageProperty)?.Address, "")
     End Function
 
 #End Region
@@ -211,6 +214,6 @@ Public Class RenroVoCoreServiceEmbedded
     End Function
 
     Public Function AssetMaster_GetByLoadDate(AuthToken As String, LoadDate As Date) As AssetListResp Implements ICoreServiceEmbedded.AssetMaster_GetByLoadDate
-        Return RenroVoCoreService.InternalAssetMaster_GetByStatus(AuthToken, CStr(LoadDate))
+        Return RenroVoCoreService.InternalAssetMaster_GetByLoadDate(AuthToken, LoadDate)
     End Function
 End Class

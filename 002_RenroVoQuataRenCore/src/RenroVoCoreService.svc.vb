@@ -411,7 +411,7 @@ Partial Public Class RenroVoCoreService
                             resp.SetError(sm.ErrCode, sm.ErrMsg)
                         Else
                             resp.ClearError()
-                            If _PrintLabel_GetByAssetId(conn, CBool(_AssetId), ObjList, errTxt) Then
+                            If _PrintLabel_GetByAssetId(conn, _AssetId, ObjList, errTxt) Then
                                 resp.ClearError()
                                 resp.PrintLabelList = ObjList
                                 resp.PrintLabelCnt = ObjList.Count

@@ -22,9 +22,6 @@ Partial Public Class RenroVoCoreService
     ''' </summary>
     Private Shared mTransientStore As New List(Of ICoreServiceEvents)
 
-    Private Const validationKey As String =
-                "YOUR_CRYPTOLICENSING_VALIDATION_KEY"
-
     Public Shared Event ClientStatusUpdate As ClientStatusUpdatedDelegate
     Public Shared Event ClientTransactionReceived As ClientTransactionReceivedDelegate
     Public Shared Event ClientConnectionChanged As ClientConnectionChangeDelegate

@@ -253,11 +253,11 @@ Public Class StationManager
                                 lstn.StnMaster.LicenseKey = sl.LicenseKey
 
                                 'Fire off the Stn Master Changed Event
-                                RaiseEvent StationChanged(StationEventType.Updated, lstn)
+                                RaiseEvent StationChanged(StationEventType.Modified, lstn)
                             End If
 
                             ' Station Name Match
-                            RaiseEvent StationChanged(StationEventType.Updated, lstn)
+                            RaiseEvent StationChanged(StationEventType.Modified, lstn)
                             Match = True
 
                             Exit For
@@ -389,10 +389,10 @@ Public Class StationManager
 
                 'Send the Relavent StationEvents
                 If StnStatusEvent.IsEnabledChanged Or StnStatusEvent.IsRunningChanged Then
-                    RaiseEvent StationChanged(StationEventType.Status, lStnInfo)
+                    RaiseEvent StationChanged(StationEventType.StatusChanged, lStnInfo)
                 End If
                 If StnStatusEvent.IsOnLineChanged Then
-                    RaiseEvent StationChanged(StationEventType.ConnectionStatus, lStnInfo)
+                    RaiseEvent StationChanged(StationEventType.ConnectionStatusChanged, lStnInfo)
                 End If
             End If
 
@@ -554,7 +554,7 @@ Public Class StationManager
                 lStnInfo.StationLoggedOff()
             End If
 
-            RaiseEvent StationChanged(StationEventType.ConnectionStatus, lStnInfo)
+            RaiseEvent StationChanged(StationEventType.ConnectionStatusChanged, lStnInfo)
         Else
             mUpdateStationList.Set()
         End If
@@ -575,7 +575,7 @@ Public Class StationManager
         If StnInfo IsNot Nothing Then
             StnInfo.StnMaster = StnMaster
             StnInfo.LogTransaction("Station Log On: " & StnMaster.Name)
-            RaiseEvent StationChanged(StationEventType.Updated, StnInfo)
+            RaiseEvent StationChanged(StationEventType.Modified, StnInfo)
         Else
             'Station Doesn't exist
             mUpdateStationList.Set()

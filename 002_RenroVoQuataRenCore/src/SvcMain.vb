@@ -77,12 +77,12 @@ Public Class SvcMain
             ' probes on the local network. The UI host gets neither, so it can only be reached by
             ' known address.
             mCoreHost.Description.Behaviors.Add(New ServiceDiscoveryBehavior())
-            mCoreHost.AddServiceEndpoint(New UdpDiscoveryEndpoint())
+            AddDiscoveryEndpoint(mCoreHost)
 
             mCoreHost.Open()
 
             mCoreEmbeddedHost.Description.Behaviors.Add(New ServiceDiscoveryBehavior())
-            mCoreEmbeddedHost.AddServiceEndpoint(New UdpDiscoveryEndpoint())
+            AddDiscoveryEndpoint(mCoreEmbeddedHost)
 
             mCoreEmbeddedHost.Open()
             mCoreUIHost.Open()
@@ -94,6 +94,18 @@ Public Class SvcMain
             AppLogger.LogMsgUncond(LogLevel.Warning, "RenroVo Customer Core: SvcMain: OnStart Error: {0}", ex.Message)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Mono refuses the UDP discovery endpoint ("Contract 'TargetService' is not implemented");
+    ''' the host then opens without it and is reached by its known address.
+    ''' </summary>
+    Private Sub AddDiscoveryEndpoint(Host As ServiceHost)
+        Try
+            Host.AddServiceEndpoint(New UdpDiscoveryEndpoint())
+        Catch ex As Exception
+            AppLogger.LogMsgUncond(LogLevel.Warning, "RenroVo QuataRen Core: SvcMain: no UDP discovery endpoint: {0}", ex.Message)
+        End Try
     End Sub
 
     Protected Overrides Sub OnStop()

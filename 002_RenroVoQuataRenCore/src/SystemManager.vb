@@ -241,13 +241,13 @@ Public Class SystemManager
                     ' State is only set here when the check succeeds. A failed check leaves
                     ' the earlier state unchanged.
                     If s.IsOpen = True Then
-                        s.state = ServiceStatus.ServiceState.Started
+                        s.state = ServiceStatus.ServiceState.Open
                     End If
                     mSqlStatus_RenroVoDB.SetState(s.IsOpen, s.ErrMsg)
                 Case "RenroVo_CustomerDataBase"
                     s.IsOpen = CBool(RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetRenroVoSqlConnectionString()))
                     If s.IsOpen = True Then
-                        s.state = ServiceStatus.ServiceState.Started
+                        s.state = ServiceStatus.ServiceState.Open
                     End If
                     mSqlStatus_CustomerDB.SetState(s.IsOpen, s.ErrMsg)
             End Select
