@@ -15,6 +15,8 @@ Public Class DBManager
     ''' One callback context shared by every client this class creates.
     ''' </summary>
     Private Shared ReadOnly mInstance As New InstanceContext(New CoreUICallbackHandler())
+    ' Each finished client is aborted, not closed: Mono's duplex Close always waits out its
+    ' timeout and throws, which would turn every answer into a failure.
 
 #End Region
 
@@ -28,13 +30,13 @@ Public Class DBManager
         Try
             client = New CoreUIClient(mInstance, App.Configuration.CoreEndpointName)
             GetStationList = client.GetStationList
-            client.Close()
+            client.Abort()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Exception in DBManager.GetStationList: {0}", ex)
             ' Abort, not Close, because a faulted channel cannot be closed cleanly.
             If client IsNot Nothing Then client.Abort()
 
-            ' Nothing, not an empty list, means failure, including a failure in Close after the
+            ' Nothing, not an empty list, means failure, including a failure in Abort after the
             ' list arrived.
             GetStationList = Nothing
         End Try
@@ -42,14 +44,14 @@ Public Class DBManager
 
     Public Shared Function UpdateStation(ByVal StnInfo As StationMaster) As Boolean
         Dim client As CoreUIClient = Nothing
-        ' False until the service answers. If Close then throws, the service's answer is still
+        ' False until the service answers. If Abort then throws, the service's answer is still
         ' returned.
         UpdateStation = False
 
         Try
             client = New CoreUIClient(mInstance, App.Configuration.CoreEndpointName)
             UpdateStation = client.UpdateStation(StnInfo)
-            client.Close()
+            client.Abort()
         Catch ex As Exception
             If client IsNot Nothing Then client.Abort()
             AppLogger.LogMsg(LogLevel.Error, "Exception in DBManager.UpdateStation: {0}", ex)
@@ -63,7 +65,7 @@ Public Class DBManager
         Try
             client = New CoreUIClient(mInstance, App.Configuration.CoreEndpointName)
             InsertStation = client.InsertStation(StnInfo)
-            client.Close()
+            client.Abort()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Exception in DBManager.InsertStation: {0}", ex)
             If client IsNot Nothing Then client.Abort()
@@ -77,7 +79,7 @@ Public Class DBManager
         Try
             client = New CoreUIClient(mInstance, App.Configuration.CoreEndpointName)
             DeleteStation = client.DeleteStation(LineNumber)
-            client.Close()
+            client.Abort()
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Exception in DBManager.DeleteStation: {0}", ex)
             If client IsNot Nothing Then client.Abort()
