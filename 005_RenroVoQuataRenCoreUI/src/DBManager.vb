@@ -4,7 +4,7 @@ Imports RenleTro.Logger
 Imports RenleTro.QuataRen.Core
 
 ''' <summary>
-''' Each call opens a new service client and closes it on success. On any exception it logs, aborts
+''' Each call opens a new service client and aborts it on success. On any exception it logs, aborts
 ''' the client and keeps the failure value.
 ''' </summary>
 Public Class DBManager
