@@ -369,11 +369,11 @@ Partial Public Class RenroVoCoreService
                     If (StationMaster.IsError) Then
                         reply.SetError(StationMaster.ErrCode, StationMaster.ErrMsg)
                     Else
-                        ' The reply object is replaced by the lookup's result, so the "Unknown
-                        ' Failure" default no longer applies. The antenna is searched under
-                        ' the station name found from the token, not under a name the caller
-                        ' passes in.
-                        reply = _AntennaMaster_GetByAnt(StationMaster.Name, AntennaId)
+                        ' The reply object is replaced by the lookup's result; Nothing (no such
+                        ' antenna or a failed query) keeps the "Unknown Failure" default. The
+                        ' antenna is searched under the station name found from the token, not
+                        ' under a name the caller passes in.
+                        reply = If(_AntennaMaster_GetByAnt(StationMaster.Name, AntennaId), reply)
                         If Not reply.IsError Then result = True
                         AppLogger.LogMsg(LogLevel.Debug, "GetAntennaMaster:  Back from 'GetAntennaMaster':  PortalName: {0}; result: {1};  RFID Ant: {2}", reply.PortalName, result.ToString, reply.RFIDAntenna.ToString)
                         If Not reply.IsError Then

@@ -29,13 +29,16 @@ Partial Public Class RenroVoCoreService
     End Sub
 
     ''' <summary>
-    ''' List.Remove returns False instead of throwing when the subscriber is not listed, so removing
-    ''' an unknown subscriber leaves the list unchanged.
+    ''' RemoveAt throws for a subscriber that is not listed (index -1), and the Catch leaves the list
+    ''' unchanged.
     ''' </summary>
     Private Shared Sub Unsubscribe(subscriber As ICoreServiceEvents)
         SyncLock (mTransientStore)
             Try
-                mTransientStore.Remove(subscriber)
+                ' On Mono each GetCallbackChannel call gives a new proxy, and a proxy does not equal
+                ' itself, so the entry is found by reference or session.
+                mTransientStore.RemoveAt(mTransientStore.FindIndex(Function(s) s Is subscriber OrElse
+                    CType(s, IContextChannel).SessionId = CType(subscriber, IContextChannel).SessionId))
             Catch ex As Exception
                 ' Do Nothing
             End Try

@@ -157,7 +157,10 @@ Public Class RenroVoCoreUIService
     Private Shared Sub Unsubscribe(subscriber As ICoreUIServiceEvents)
         SyncLock (mTransientStore)
             Try
-                mTransientStore.Remove(subscriber)
+                ' On Mono each GetCallbackChannel call gives a new proxy, and a proxy does not equal
+                ' itself, so the entry is found by reference or session.
+                mTransientStore.RemoveAt(mTransientStore.FindIndex(Function(s) s Is subscriber OrElse
+                    CType(s, IContextChannel).SessionId = CType(subscriber, IContextChannel).SessionId))
             Catch ex As Exception
                 ' Do Nothing
             End Try

@@ -204,17 +204,22 @@ namespace System.Data.SqlClient
 
         internal SqlDataReader(SqliteCommand cmd, SqliteDataReader inner) { this.cmd = cmd; this.inner = inner; }
 
-        public bool Read() { return inner.Read(); }
+        bool onRow;
+
+        public bool Read() { return onRow = inner.Read(); }
 
         public bool HasRows { get { return inner.HasRows; } }
 
         public int FieldCount { get { return inner.FieldCount; } }
 
-        public object this[string name] { get { return inner[name]; } }
+        // As SQL Server's reader does, reading a column before Read() or after it returned false throws.
+        SqliteDataReader Row { get { if (!onRow) throw new InvalidOperationException("Invalid attempt to read when no data is present."); return inner; } }
 
-        public object this[int i] { get { return inner[i]; } }
+        public object this[string name] { get { return Row[name]; } }
 
-        public bool IsDBNull(int i) { return inner.IsDBNull(i); }
+        public object this[int i] { get { return Row[i]; } }
+
+        public bool IsDBNull(int i) { return Row.IsDBNull(i); }
 
         public void Close() { inner.Close(); }
 

@@ -188,6 +188,7 @@ Public Class CoreServiceTests
         Dim viaCore = c.GetAntennaMaster(F.Token("Station1"), 1)
         Ok(viaCore)
         Assert.True(viaCore.Enabled)
+        Assert.True(c.GetAntennaMaster(F.Token("Station1"), 9).IsError)
         Assert.True(u.DeleteAntennaMaster("Station1", 1))
         Assert.Empty(u.GetAntennaMasterList("Station1"))
 
@@ -199,6 +200,27 @@ Public Class CoreServiceTests
         CoreFixture.WaitFor(Function() ev.Received.OfType(Of ServiceStatus).Select(Function(s) s.IsOpen).SequenceEqual({False, True}))
         u.Unsubscribe()
         u.Abort() : c.Abort()
+    End Sub
+
+    <Fact>
+    Public Sub Unsubscribe_EndsCallbacksToThatClientOnly()
+        Dim gone As New Events, kept As New Events
+        Dim uGone = UI(gone), uKept = UI(kept), cGone = Core(gone), cKept = Core(kept), t = F.Token("Station1"), epc = Tag("A0000000049")
+        uGone.Subscribe() : uKept.Subscribe() : cGone.Subscribe() : cKept.Subscribe()
+        uGone.Unsubscribe() : cGone.Unsubscribe()
+
+        App.Configuration.SQLServer = F.DbFolder & "-missing"
+        uKept.GetServiceStatuses()
+        App.Configuration.SQLServer = F.DbFolder
+        Ok(cKept.LogObservation(t, Obs(epc, Observation.ObservationType.TagVerificationPrinted)))
+        Dim a = cKept.AssetMaster_GetByAssetId(t, "A0000000049")
+        a.LoadStatus = "Ready"
+        Ok(cKept.AssetMaster_Upsert(t, a))
+        Ok(cKept.LogObservation(t, Obs(epc, Observation.ObservationType.MasterCylinder)))
+        CoreFixture.WaitFor(Function() kept.Received.OfType(Of ServiceStatus).Any() AndAlso kept.Received.OfType(Of LoadStatus).Any())
+        Assert.Empty(gone.Received)
+        uKept.Unsubscribe() : cKept.Unsubscribe()
+        uGone.Abort() : uKept.Abort() : cGone.Abort() : cKept.Abort()
     End Sub
 
     <Fact>
