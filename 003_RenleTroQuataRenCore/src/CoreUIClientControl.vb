@@ -174,7 +174,13 @@ Public Class CoreUIClientControl
                         ' only when no event woke the wait. The shutdown event in the list
                         ' ends the wait early.
                         If (Me.IsConnected) Then
-                            Me.mUIComm.GetVersion()
+                            Try
+                                Me.mUIComm.GetVersion()
+                            Catch ex As Exception
+                                ' On Mono the channel stays Opened after a failed call, so a failed
+                                ' poll closes the client as a failed Subscribe does.
+                                CloseComm()
+                            End Try
                         End If
                     End If
 

@@ -230,14 +230,16 @@ Public Class MinToSysTrayMgr
 	''' <remarks>Shows the form thats installed in the tray minimizer.</remarks>
 	Public Sub ShowForm()
 		If Not mForm Is Nothing Then
+			' Restored first: on Mono, showing a form that is still minimised raises Resize, which
+			' would hide it again.
+			If mForm.WindowState = FormWindowState.Minimized Then
+				mForm.WindowState = FormWindowState.Normal
+			End If
+
 			If (Not mForm.ShowInTaskbar) Then
 				mForm.Visible = True
 				mForm.ShowInTaskbar = True
 				mForm.FormBorderStyle = FormBorderStyle.Sizable
-			End If
-
-			If mForm.WindowState = FormWindowState.Minimized Then
-				mForm.WindowState = FormWindowState.Normal
 			End If
 
 			' The icon stays only if enabled and HideIconOnShow is off.

@@ -36,6 +36,9 @@ Public Class frmMain
 
     Protected Overrides Sub OnLoad(e As EventArgs)
         MyBase.OnLoad(e)
+        ' Mono raises Load again each time the window is recreated (the tray manager changes
+        ' ShowInTaskbar), so the one-time setup runs on the first Load only.
+        If mTrayMgr IsNot Nothing Then Return
         mTrayMgr = New MinToSysTrayMgr(Me)
         AddHandler CoreUICallbackHandler.StationEvent, AddressOf StationEvent
         AddHandler CoreUICallbackHandler.ServiceStateStateChanged, AddressOf ServiceStateChanged

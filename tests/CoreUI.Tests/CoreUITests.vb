@@ -66,6 +66,24 @@ Public Class CoreUITests
         Return Application.OpenForms(Application.OpenForms.Count - 1)
     End Function
 
+    ''' <summary>
+    ''' Runs Act, closes the message box it opens and returns the box's caption.
+    ''' </summary>
+    Private Shared Function MessageCaption(Act As Action) As String
+        Dim Caption As String = Nothing
+        Using Tmr As New Timer With {.Interval = 100}
+            AddHandler Tmr.Tick, Sub()
+                                     If Caption Is Nothing AndAlso TopForm().GetType().Name = "MessageBoxForm" Then
+                                         Caption = TopForm().Text
+                                         TopForm().Close()
+                                     End If
+                                 End Sub
+            Tmr.Start()
+            Act()
+        End Using
+        Return Caption
+    End Function
+
 #End Region
 
     <Fact>
@@ -160,16 +178,70 @@ Public Class CoreUITests
     End Sub
 
     <Fact>
-    Public Sub OptionsDialogWritesConfiguration()
+    Public Sub OptionsDatabaseTabRefusesBlankDatabaseKeepsWhatIsSavedAndReopensWithIt()
         Dim Provider = UseTempConfig()
         App.Configuration.StationViewOrder = "B,A"
         Using Frm As New frmOptions()
             Frm.Show()
-            Application.DoEvents()
+            Ctl(Of TextBox)(Frm, "txtRenroVoSQLDataSource").Text = "/srv/sql"
+            Ctl(Of TextBox)(Frm, "txtRenroVoInitialCatalog").Text = " "
+            Ctl(Of CheckBox)(Frm, "chkRenroVoUseSqlLogin").Checked = True
+            Ctl(Of TextBox)(Frm, "txtRenroVoSqlUser").Text = "renrovo"
+            Ctl(Of TextBox)(Frm, "txtRenroVoSQLPassword").Text = "secret"
+            Assert.Equal("Validation Error", MessageCaption(AddressOf Ctl(Of Button)(Frm, "btnOK").PerformClick))
+            Assert.True(Frm.Visible, "dialog stays open")
+            Ctl(Of TextBox)(Frm, "txtRenroVoInitialCatalog").Text = "RenroVo_Other"
             Ctl(Of Button)(Frm, "btnOK").PerformClick()
         End Using
-        Assert.Equal("B,A", ReadConfig(Provider).StationViewOrder)
+
+        ' As on the next start: the settings come from the file.
+        App.Configuration = ReadConfig(Provider)
+        App.Configuration.Provider = Provider
+        Assert.Equal("B,A", App.Configuration.StationViewOrder)
+        Assert.False(App.Configuration.SQLIntegratedSecurity)
+        Using Frm As New frmOptions()
+            Frm.Show()
+            Assert.Equal("/srv/sql", Ctl(Of TextBox)(Frm, "txtRenroVoSQLDataSource").Text)
+            Assert.Equal("RenroVo_Other", Ctl(Of TextBox)(Frm, "txtRenroVoInitialCatalog").Text)
+            Assert.True(Ctl(Of CheckBox)(Frm, "chkRenroVoUseSqlLogin").Checked)
+            Assert.Equal("renrovo", Ctl(Of TextBox)(Frm, "txtRenroVoSqlUser").Text)
+            Assert.Equal("secret", Ctl(Of TextBox)(Frm, "txtRenroVoSQLPassword").Text)
+        End Using
         File.Delete(Provider.ConfigurationFile)
+    End Sub
+
+    <Fact>
+    Public Sub TestConnectionStringOpensAnExistingDatabaseOnly()
+        Dim Folder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString())
+        Directory.CreateDirectory(Folder)
+        Mono.Data.Sqlite.SqliteConnection.CreateFile(Path.Combine(Folder, "RenroVo_QuataRen.db"))
+        Using Frm As New frmOptions()
+            Frm.Show()
+            ' A button on a tab page that is not shown does not click.
+            Ctl(Of TabControl)(Frm, "xtcMenu").SelectedTab = Ctl(Of TabPage)(Frm, "tabDatabase")
+            Ctl(Of TextBox)(Frm, "txtRenroVoSQLDataSource").Text = Folder
+            Ctl(Of TextBox)(Frm, "txtRenroVoInitialCatalog").Text = "RenroVo_QuataRen"
+            Ctl(Of CheckBox)(Frm, "chkRenroVoUseSqlLogin").Checked = False
+            Dim Test As Action = AddressOf Ctl(Of Button)(Frm, "btnRenroVoTestSqlConnectionString").PerformClick
+            Assert.Equal("Success", MessageCaption(Test))
+            Ctl(Of TextBox)(Frm, "txtRenroVoInitialCatalog").Text = "NoSuchDatabase"
+            Assert.Equal("Error...", MessageCaption(Test))
+        End Using
+        Directory.Delete(Folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub UIControlSeesTheCoreGoAndComeBack()
+        Dim Ctrl As New CoreUIClientControl("NetTcp_CoreUIService")
+        Dim Core As New CoreHost("S1")
+        Ctrl.Start()
+        Assert.True(PumpUntil(Function() Ctrl.IsConnected), "connected")
+        Core.Dispose()
+        Assert.True(PumpUntil(Function() Not Ctrl.IsConnected), "not connected once the Core has gone")
+        Using Core2 As New CoreHost("S1")
+            Assert.True(PumpUntil(Function() Ctrl.GetAllStations().Count = 1), "connected again")
+        End Using
+        RenleTro.Threading.ThreadManager.ShutdownThreads(5000, Ctrl)
     End Sub
 
 End Class
