@@ -22,7 +22,7 @@ Public Class CoreUITests
 
     Private Shared Function ReadConfig(Provider As IConfigurationProvider) As AppConfig
         Dim Config As New AppConfig()
-        Provider.Read(Config)
+        Config.Initialize(Provider)
         Return Config
     End Function
 
@@ -196,7 +196,6 @@ Public Class CoreUITests
 
         ' As on the next start: the settings come from the file.
         App.Configuration = ReadConfig(Provider)
-        App.Configuration.Provider = Provider
         Assert.Equal("B,A", App.Configuration.StationViewOrder)
         Assert.False(App.Configuration.SQLIntegratedSecurity)
         Using Frm As New frmOptions()
