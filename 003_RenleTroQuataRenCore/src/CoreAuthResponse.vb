@@ -26,14 +26,14 @@ Public Class CoreAuthResponse
 End Class
 
 ''' <summary>
-''' Reply to AuthenticateStationDorado on the embedded contract.
+''' Reply to AuthenticateStationDorado on the embedded contract, with CoreAuthResponse's fields.
 ''' </summary>
 <Serializable()>
 <DebuggerDisplay("{ToString(),nq}")>
 <DataContract>
 <CLSCompliant(False)>
 Public Class CoreAuthResponseDorado
-    Inherits CoreMessage
+    Inherits CoreAuthResponse
 
     Public Sub New()
         MyBase.New()
@@ -42,10 +42,4 @@ Public Class CoreAuthResponseDorado
     Public Sub New(ByVal ErrCode As ErrorCode, ByVal ErrMsg As String)
         MyBase.New(ErrCode, ErrMsg)
     End Sub
-
-    <DataMember(IsRequired:=False, Order:=0)>
-    Public AuthToken As String
-
-    <DataMember(IsRequired:=False, Order:=1)>
-    Public StationType As String
 End Class
