@@ -73,7 +73,7 @@ Public Class CoreFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each h In mHosts
-            h.Abort()
+            h.Close()
         Next
         mSysMgr.Shutdown()
         mSysMgr.WaitForShutdown(5000)
