@@ -1,4 +1,5 @@
 Imports System.IO
+Imports RenleTro.QuataRen.Core
 Imports Westwind.Utilities.Configuration
 
 ''' <summary>
@@ -99,11 +100,11 @@ Public Class AppConfig
     Protected Overrides Function OnCreateDefaultProvider(sectionName As String, configData As Object) As IConfigurationProvider
         Dim provider = New ConfigurationFileConfigurationProvider(Of AppConfig)()
 
-        If Not Directory.Exists(GlobalFunctions.GetCommonAppDataPath) Then
-            Directory.CreateDirectory(GlobalFunctions.GetCommonAppDataPath)
+        If Not Directory.Exists(CoreClientControl.GetCommonAppDataPath()) Then
+            Directory.CreateDirectory(CoreClientControl.GetCommonAppDataPath())
         End If
         provider.ConfigurationSection = sectionName
-        provider.ConfigurationFile = Path.Combine(GlobalFunctions.GetCommonAppDataPath, CONFIG_NAME & ".config")
+        provider.ConfigurationFile = Path.Combine(CoreClientControl.GetCommonAppDataPath(), CONFIG_NAME & ".config")
         provider.EncryptionKey = "ENCRYPTION_KEY_PLACEHOLDER"
         provider.PropertiesToEncrypt = "SQLPassword"
 

@@ -1,31 +1,6 @@
-Imports System.IO
 Imports System.Data.SqlClient
 
 Module GlobalFunctions
-
-    ''' <summary>
-    ''' Builds CommonApplicationData\Company\Product.
-    ''' </summary>
-    Public Function GetCommonAppDataPath() As String
-
-        Static ret As String = Nothing
-
-        If ret Is Nothing Then
-            ret = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
-            ret = Path.Combine(ret, CleanFileName(My.Application.Info.CompanyName))
-            ret = Path.Combine(ret, CleanFileName(My.Application.Info.ProductName))
-        End If
-
-        Return ret
-
-    End Function
-
-    Public Function CleanFileName(fileName As String) As String
-
-        Return Path.GetInvalidFileNameChars.Aggregate(fileName,
-                                                      Function(current, c) current.Replace(c.ToString(), String.Empty))
-
-    End Function
 
     ''' <summary>
     ''' Connection string of the RenroVo database, from the configured server, database and login.

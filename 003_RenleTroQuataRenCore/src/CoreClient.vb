@@ -10,10 +10,6 @@ Public Class CoreClient
     Inherits DuplexClientBase(Of ICoreService)
     Implements ICoreService
 
-    Public Sub New(ByVal callbackInstance As InstanceContext)
-        MyBase.New(callbackInstance)
-    End Sub
-
     ''' <summary>
     ''' Reads the binding and address from the named endpoint in the application configuration.
     ''' </summary>
@@ -22,10 +18,6 @@ Public Class CoreClient
     End Sub
 
     Public Sub New(ByVal callbackInstance As InstanceContext, ByVal endpointConfigurationName As String, ByVal remoteAddress As String)
-        MyBase.New(callbackInstance, endpointConfigurationName, remoteAddress)
-    End Sub
-
-    Public Sub New(ByVal callbackInstance As InstanceContext, ByVal endpointConfigurationName As String, ByVal remoteAddress As EndpointAddress)
         MyBase.New(callbackInstance, endpointConfigurationName, remoteAddress)
     End Sub
 
