@@ -431,7 +431,7 @@ namespace RenroVo.QuataRen.TagStructure
         /// <returns>Encoded as string that contains the bar coded information.</returns>
         public override string GetEncodingString()
         {
-            return string.Format("{0:D}.{1}.{2}.{3}", FilterValue, Tag_Type.ToString(), PlantNum.ToString(), HN, Napex_ID.ToString());
+            return string.Format("{0}.{1:D4}.{2:D3}.{3:D2}.{4}.{5:D10}", (byte)FilterValue, (int)Napex_ID, (byte)Tag_Type, (byte)PlantNum, HN_1, HN_2);
         }
 
         /// <summary>
@@ -498,7 +498,7 @@ namespace RenroVo.QuataRen.TagStructure
 
             if (IsValidFlag)
             {
-                IsValidFlag = IsHN1Valid(GetEPCField("HN 1", 43, 36, 8, DecodeHN1));
+                IsValidFlag = IsHN1Valid(new byte[] { (byte)GetEPCField("HN 1", 43, 36) });
             }
 
             if (IsValidFlag)
@@ -835,7 +835,7 @@ namespace RenroVo.QuataRen.TagStructure
             return HN1;
         }
 
-        protected internal QuataRen96() : this(0x4108, new ushort[8])
+        protected internal QuataRen96() : this(0x3108, new ushort[6])
         {
             // Example of an empty QuataRen Tag consisting of all zeros.
         }

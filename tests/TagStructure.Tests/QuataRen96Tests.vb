@@ -34,6 +34,8 @@ Public Class QuataRen96Tests
         Assert.True(NewTag().Equals(longForm))
         Assert.True(NewTag().Equals(shortForm))
         Assert.True(QuataRen96Factory.Instance.IsValidTagEncoding("urn:napex:tag:quataren-96:2.6044.002.03.A.0000000047"))
+        Assert.Equal("urn:napex:tag:quataren-96:2.6044.002.03.A.0000000047", NewTag().GetTagUriString())
+        Assert.True(NewTag().Equals(QuataRen96.ParseTagEncodingURI(NewTag().GetDecodedString())))
 
         Assert.Throws(Of EPCUriInvalidException)(Function() QuataRen96.ParseTagEncodingURI("urn:napex:tag:quataren-96:2.6044.002.03.A.47"))
         Dim t As QuataRen96 = NewTag()
@@ -53,6 +55,9 @@ Public Class QuataRen96Tests
         Assert.Null(QuataRen96.TryConvertTagDataToQuataRen96(tag.ProtocolControl, New UShort(4) {}))
         Assert.Null(QuataRen96.TryConvertTagDataToQuataRen96(CUShort(&H310B), data))            ' AFI 0B: filter 3 not accepted
         Assert.Null(QuataRen96.TryConvertTagDataToQuataRen96(CUShort(&H300A), data))            ' toggle bit clear
+        Dim badHN1 As UShort() = tag.GetEPCData()
+        badHN1(3) = CUShort((badHN1(3) And &HF00F) Or (AscW("#"c) << 4))                           ' HN 1 byte "#"
+        Assert.Null(QuataRen96Factory.Instance.Create(tag.ProtocolControl, badHN1))
         Assert.Null(QuataRen96.TryConvertTagHexToQuataRen96(""))
         Assert.Null(QuataRen96.TryConvertTagHexToQuataRen96("310A.XYZ"))
         Assert.Null(QuataRen96.TryConvertTagHexToQuataRen96(hex.Substring(0, hex.Length - 4)))
