@@ -43,6 +43,9 @@ Public Class frmReprint
                         Catch ex As Exception
                             MessageBox.Show("Reprint Failed")
                             RenleTro.Logger.AppLogger.LogMsg(RenleTro.Logger.LogLevel.Error, "Exception in mfrmMain.Reprint:  Error={0}", ex.Message)
+                            ' No success is reported and the form stays open; reading resumes when
+                            ' the user closes it.
+                            Continue For
                         End Try
                         If Reprint = True Then
                             mfrmMain.enableReadTimer()

@@ -100,6 +100,11 @@ Public Class LabelPrintTests
             main.Show()
             frm.Show()
             frm.Controls.Find("txtHN", True).Single().Text = "H1234567890"
+            ' A printer that does not answer (nothing listens on 127.0.0.2) leaves the dialog open.
+            App.Configuration.PrinterIPAddress = "127.0.0.2"
+            WithDialogs(Sub(f) f.Close(), Sub() Click(frm, "btnReprint"))
+            Assert.True(frm.Visible, "dialog stays open after a failed reprint")
+            App.Configuration.PrinterIPAddress = "127.0.0.1"
             ' The dialog that tells of the reprint is closed by the timer.
             WithDialogs(Sub(f) f.Close(), Sub() Click(frm, "btnReprint"))
         End Using
