@@ -191,9 +191,9 @@ Public Class MinToSysTrayMgr
 			End If
 
 			If (String.IsNullOrEmpty(mNotifyIcon.Text)) Then
-				' NotifyIcon.Text is limited to 63 characters on .NET Framework, so a long
-				' form caption plus this suffix makes the assignment throw.
-				mNotifyIcon.Text = mForm.Text & vbCrLf & "Double Click to Show"
+				' NotifyIcon.Text takes at most 63 characters, so the form caption is cut to
+				' the 41 that leave room for this suffix.
+				mNotifyIcon.Text = Left(mForm.Text, 41) & vbCrLf & "Double Click to Show"
 			End If
 
 			' Set directly rather than through Enabled, so the form is then brought to match
@@ -330,9 +330,10 @@ Public Class MinToSysTrayMgr
 	End Sub
 
 	Private Sub mForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs)
-		' Only closes by the user are turned into a hide. Other close reasons, such as Windows
-		' shutting down or the application exiting, go ahead.
-		If (sender Is mForm AndAlso e.CloseReason = CloseReason.UserClosing AndAlso mMinimizeOnClose AndAlso Not mSysTrayExit) Then
+		' Only closes by the user are turned into a hide, and only while enabled, because HideForm
+		' does nothing while disabled. Other close reasons, such as Windows shutting down or the
+		' application exiting, go ahead.
+		If (sender Is mForm AndAlso e.CloseReason = CloseReason.UserClosing AndAlso mMinimizeOnClose AndAlso mEnabled AndAlso Not mSysTrayExit) Then
 			HideForm()
 			e.Cancel = True
 		End If

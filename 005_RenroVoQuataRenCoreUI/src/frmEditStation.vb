@@ -180,9 +180,9 @@ Partial Public Class frmEditStation
   Private Sub GetDataFromFormControls()
     If mValidator.AllControlsAreValid Then
 
-      ' A new object replaces the one passed in. The caller must read StnConfig after OK to get
-      ' the result.
-      mStnConfig = New StationMaster()
+      ' A new station gets a new object; an edited one keeps the fields this form does not set,
+      ' such as its IP address. The caller reads StnConfig after OK to get the result.
+      If mStnConfig Is Nothing Then mStnConfig = New StationMaster()
 
       mStnConfig.Name = txtName.Text.Trim()
       mStnConfig.Description = txtDescription.Text.Trim()

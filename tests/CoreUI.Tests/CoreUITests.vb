@@ -118,6 +118,7 @@ Public Class CoreUITests
 
                 ' Each step waits for its dialog on top, acts, and reports done.
                 Dim Steps As New Queue(Of Func(Of Form, Boolean))
+                Dim EditedIP As String = Nothing
                 Steps.Enqueue(Function(f) TypeOf f Is frmEditStations AndAlso Ctl(Of ListView)(f, "lvwStations").Items.Count = 2 AndAlso Post(f, "btnNew"))
                 Steps.Enqueue(Function(f)
                                   If f.Text <> "New Station" Then Return False
@@ -130,6 +131,12 @@ Public Class CoreUITests
                               End Function)
                 Steps.Enqueue(Function(f)
                                   If Not TypeOf f Is frmEditStations OrElse Ctl(Of ListView)(f, "lvwStations").Items.Count <> 3 Then Return False
+                                  ' An IP address, as a station's authentication stores it; the edit must keep it.
+                                  Using Conn As New Mono.Data.Sqlite.SqliteConnection("Enlist=N;Data Source=" & Path.Combine(RenroVo.QuataRen.Core.App.Configuration.SQLServer, "RenroVo_QuataRen.db")),
+                                        Cmd As New Mono.Data.Sqlite.SqliteCommand("UPDATE StationMaster SET IPAddress = '10.0.0.3' WHERE Name = 'S3'", Conn)
+                                      Conn.Open()
+                                      Cmd.ExecuteNonQuery()
+                                  End Using
                                   SelectStation(Ctl(Of ListView)(f, "lvwStations"), "S3")
                                   Return Post(f, "btnEdit")
                               End Function)
@@ -140,6 +147,7 @@ Public Class CoreUITests
                               End Function)
                 Steps.Enqueue(Function(f)
                                   If Not TypeOf f Is frmEditStations OrElse Ctl(Of ListView)(f, "lvwStations").Items(2).SubItems(1).Text <> "Third edited" Then Return False
+                                  EditedIP = Ctl(Of ListView)(f, "lvwStations").Items(2).SubItems(2).Text
                                   SelectStation(Ctl(Of ListView)(f, "lvwStations"), "S1")
                                   Return Post(f, "btnDelete")
                               End Function)
@@ -165,6 +173,7 @@ Public Class CoreUITests
                     Frm.MainMenuStrip.Items(0).PerformClick()
                 End Using
                 Assert.Equal(0, Steps.Count)
+                Assert.Equal("10.0.0.3", EditedIP)
 
                 Dim Stations As List(Of StationMaster) = DBManager.GetStationList()
                 Assert.Equal("S2,S3", String.Join(",", Stations.Select(Function(s) s.Name).OrderBy(Function(n) n)))
@@ -227,6 +236,16 @@ Public Class CoreUITests
             Assert.Equal("Error...", MessageCaption(Test))
         End Using
         Directory.Delete(Folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub TrayManagerTakesALongCaptionAndLetsTheFormCloseWhileDisabled()
+        Using Frm As New Form With {.Text = New String("x"c, 50)}
+            Frm.Show()
+            Dim Tray As New MinToSysTrayMgr(Frm, False) With {.MinimizeOnClose = True}
+            Frm.Close()
+            Assert.False(Frm.Visible, "closed")
+        End Using
     End Sub
 
     <Fact>
