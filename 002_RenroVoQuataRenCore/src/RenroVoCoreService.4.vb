@@ -340,13 +340,13 @@ Partial Public Class RenroVoCoreService
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@Notes", TheAsset.Notes, 1000, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@Status", TheAsset.Status, 20, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@HN", TheAsset.HN, 11, True))
-            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@LoadDate", TheAsset.LoadDate, True))
             If TheAsset.LoadDate < datResetDate Then TheAsset.LoadDate = datResetDate
+            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@LoadDate", TheAsset.LoadDate, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@LoadNumber", TheAsset.LoadNumber, 20, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@LoadStatus", TheAsset.LoadStatus, 20, True))
-            ' Only CompleteDate is raised to the 1901 cutoff before it is bound here.
-            ' CreateDate, LastSeen and TimeStamp are bound as they stand, with no cutoff
-            ' applied.
+            ' Only LoadDate and CompleteDate are raised to the 1901 cutoff before they are
+            ' bound. CreateDate, LastSeen and TimeStamp are bound as they stand, with no
+            ' cutoff applied.
             If TheAsset.CompleteDate < datResetDate Then TheAsset.CompleteDate = datResetDate
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@CompleteDate", TheAsset.CompleteDate, False))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@TimeStamp", TheAsset.TimeStamp, True))

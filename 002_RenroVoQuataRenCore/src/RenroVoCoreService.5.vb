@@ -5,6 +5,7 @@ Imports RenleTro.Logger.AppLogger
 Imports RenleTro.Utility.StringTools
 Imports RenleTro.Utility.EventLogging
 Imports RenleTro.QuataRen.Core
+Imports RenroVo.QuataRen.TagStructure
 
 Partial Public Class RenroVoCoreService
     Implements ICoreService
@@ -49,10 +50,10 @@ Partial Public Class RenroVoCoreService
             SqlCmd.Parameters.Add(AsSqlParameter("@Status", TheAsset.Status, 20, True))
             SqlCmd.Parameters.Add(AsSqlParameter("@HN", TheAsset.HN, 11, True))
             'Timeline
-            SqlCmd.Parameters.Add(AsSqlParameter("@LoadDate", TheAsset.LoadDate, True))
             If (TheAsset.LoadDate) < Arbitrary Then
                 TheAsset.LoadDate = Arbitrary
             End If
+            SqlCmd.Parameters.Add(AsSqlParameter("@LoadDate", TheAsset.LoadDate, True))
             SqlCmd.Parameters.Add(AsSqlParameter("@LoadNumber", TheAsset.LoadNumber, 20, True))
             SqlCmd.Parameters.Add(AsSqlParameter("@LoadStatus", TheAsset.LoadStatus, 20, True))
             ' CompleteDate is floored before its parameter is built, so the row never gets an
@@ -220,6 +221,7 @@ Partial Public Class RenroVoCoreService
                                 ' -32768..32767. That exception is caught below, and the method
                                 ' then returns False.
                                 _Inv.TagFilterValue = CShort(GetIntegerValue(SqlRdr("TagFilterValue"), 1))
+                                _Inv.TagType = CType([Enum].Parse(GetType(QuataRen96.TagType), GetStringValue(SqlRdr("TagType"), "Unknown", True)), QuataRen96.TagType)
                                 _Inv.AssetId = GetStringValue(SqlRdr("AssetId"), "Unknown", False)
                                 _Inv.CreateDate = GetDateValue(SqlRdr("CreateDate"), Arbitrary)
 
@@ -365,6 +367,7 @@ Partial Public Class RenroVoCoreService
                                 ' Default 1 for a null TagFilterValue. Values outside the Int16
                                 ' range throw here, which ends the read with False.
                                 _Asset.TagFilterValue = CShort(GetIntegerValue(SqlRdr("TagFilterValue"), 1))
+                                _Asset.TagType = CType([Enum].Parse(GetType(QuataRen96.TagType), GetStringValue(SqlRdr("TagType"), "Unknown", True)), QuataRen96.TagType)
                                 _Asset.AssetId = GetStringValue(SqlRdr("AssetId"), "Unknown", False)
                                 _Asset.CreateDate = GetDateValue(SqlRdr("CreateDate"), Arbitrary)
 

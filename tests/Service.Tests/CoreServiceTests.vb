@@ -260,4 +260,28 @@ Public Class CoreServiceTests
         c.Abort() : e.Abort()
     End Sub
 
+    <Fact>
+    Public Sub AssetMaster_ReadsGiveStoredTagType_AndSavingKeepsIt()
+        Dim c = Core(), t = F.Token("Station1")
+        Ok(c.AssetMaster_Upsert(t, New Asset With {.AssetId = "H0000000003", .HN = "H0000000003", .RFIDEPC = Tag("H0000000003"), .Status = "Typed",
+                                                   .LoadDate = Date.Today.AddDays(-3), .TagType = QuataRen96.TagType.TagType2}))
+        Dim a = c.AssetMaster_GetByAssetId(t, "H0000000003")
+        Assert.Equal(QuataRen96.TagType.TagType2, a.TagType)
+        Assert.Equal(QuataRen96.TagType.TagType2, c.AssetMaster_GetByStatus(t, "Typed").AssetList.Single().TagType)
+        Assert.Equal(QuataRen96.TagType.TagType2, c.AssetMaster_GetByLoadDate(t, Date.Today.AddDays(-3)).AssetList.Single().TagType)
+        Ok(c.AssetMaster_Upsert(t, a))
+        Assert.Equal("TagType2", F.Sql("SELECT TagType FROM AssetMaster WHERE AssetID = 'H0000000003'"))
+        c.Abort()
+    End Sub
+
+    <Fact>
+    Public Sub AssetMaster_UpdateWithUnsetLoadDate_StoresTheCutoffAsTheInsertDoes()
+        Dim c = Core(), t = F.Token("Station1")
+        Dim a As New Asset With {.AssetId = "H0000000004", .HN = "H0000000004", .RFIDEPC = Tag("H0000000004"), .TagType = QuataRen96.TagType.TagType1}
+        Ok(c.AssetMaster_Upsert(t, a))
+        Ok(c.AssetMaster_Upsert(t, a))
+        Assert.Contains(c.AssetMaster_GetByLoadDate(t, #1/1/1901#).AssetList, Function(x) x.AssetId = "H0000000004")
+        c.Abort()
+    End Sub
+
 End Class
