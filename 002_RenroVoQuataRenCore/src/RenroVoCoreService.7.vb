@@ -283,7 +283,8 @@ Partial Public Class RenroVoCoreService
     ''' <summary>
     ''' Works on the caller's command and adds all eight parameters to it. Calling this twice
     ''' with the same SqlCmd would add each name again, so its Parameters must be empty on
-    ''' entry. Every listed column is overwritten from StnMaster, not only changed ones.
+    ''' entry. Every listed column is overwritten from StnMaster, not only changed ones; a
+    ''' property that is Nothing is written as NULL.
     ''' </summary>
     Friend Shared Function _StationMaster_Update(ByVal SqlCmd As SqlCommand, ByVal StnMaster As StationMaster, ByRef ErrMsg As String) As Boolean
         Dim retVal As Boolean = False
@@ -291,12 +292,12 @@ Partial Public Class RenroVoCoreService
             ' The row is matched on both Name and StationType, so a station whose type has
             ' changed in StnMaster will not match and the method returns False.
             SqlCmd.CommandText = "UPDATE [dbo].[StationMaster]    SET [Description] = @Description ,[ActivationKey] = @ActivationKey       ,[IPAddress] = @IPAddress ,[AuthToken] = @AuthToken ,[AuthTimestamp] = @AuthTimestamp ,[LicenseKey] = @LicenseKey  WHERE [Name] = @Name and [StationType] = @StationType"
-            SqlCmd.Parameters.AddWithValue("@Description", StnMaster.Description)
-            SqlCmd.Parameters.AddWithValue("@ActivationKey", StnMaster.ActivationKey)
-            SqlCmd.Parameters.AddWithValue("@IPAddress", StnMaster.IPAddress)
-            SqlCmd.Parameters.AddWithValue("@AuthToken", StnMaster.AuthToken)
+            SqlCmd.Parameters.AddWithValue("@Description", If(CObj(StnMaster.Description), DBNull.Value))
+            SqlCmd.Parameters.AddWithValue("@ActivationKey", If(CObj(StnMaster.ActivationKey), DBNull.Value))
+            SqlCmd.Parameters.AddWithValue("@IPAddress", If(CObj(StnMaster.IPAddress), DBNull.Value))
+            SqlCmd.Parameters.AddWithValue("@AuthToken", If(CObj(StnMaster.AuthToken), DBNull.Value))
             SqlCmd.Parameters.AddWithValue("@AuthTimestamp", StnMaster.AuthTimestamp)
-            SqlCmd.Parameters.AddWithValue("@LicenseKey", StnMaster.LicenseKey)
+            SqlCmd.Parameters.AddWithValue("@LicenseKey", If(CObj(StnMaster.LicenseKey), DBNull.Value))
             SqlCmd.Parameters.AddWithValue("@Name", StnMaster.Name)
             SqlCmd.Parameters.AddWithValue("@StationType", StnMaster.StationType)
             ' The connection is opened here if closed and is left open afterwards.

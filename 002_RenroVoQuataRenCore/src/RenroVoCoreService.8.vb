@@ -82,13 +82,12 @@ Partial Public Class RenroVoCoreService
                             ",[LicenseKey] = @LicenseKey " & _
                             " WHERE  [Name] = @Name "
 
-                        ' A property that is Nothing gives a parameter with no value, which SQL
-                        ' Server treats as not supplied. ExecuteNonQuery then throws and the call
-                        ' returns False, so every bound property must be set.
+                        ' A property that is Nothing is sent as DBNull and written as NULL; a
+                        ' parameter with no value would be taken by SQL Server as not supplied.
                         objCommand.Parameters.AddWithValue("@StationType", StnMaster.StationType)
-                        objCommand.Parameters.AddWithValue("@Description", StnMaster.Description)
-                        objCommand.Parameters.AddWithValue("@ActivationKey", StnMaster.ActivationKey)
-                        objCommand.Parameters.AddWithValue("@LicenseKey", StnMaster.LicenseKey)
+                        objCommand.Parameters.AddWithValue("@Description", If(CObj(StnMaster.Description), DBNull.Value))
+                        objCommand.Parameters.AddWithValue("@ActivationKey", If(CObj(StnMaster.ActivationKey), DBNull.Value))
+                        objCommand.Parameters.AddWithValue("@LicenseKey", If(CObj(StnMaster.LicenseKey), DBNull.Value))
 
                         objCommand.Parameters.AddWithValue("@Name", StnMaster.Name)
                         ' True only when exactly one row changed. An unknown Name gives 0 and
@@ -133,13 +132,13 @@ Partial Public Class RenroVoCoreService
                                         ",@LicenseKey) ", sqlConn)
                         sqlComm.Parameters.AddWithValue("@Name", StnMaster.Name)
                         sqlComm.Parameters.AddWithValue("@StationType", StnMaster.StationType)
-                        sqlComm.Parameters.AddWithValue("@Description", StnMaster.Description)
+                        sqlComm.Parameters.AddWithValue("@Description", If(CObj(StnMaster.Description), DBNull.Value))
                         ' The caller's CreationDate is ignored, and the service's local clock
                         ' stamps the row. IPAddress, AuthToken and AuthTimestamp are not written
                         ' by this insert.
                         sqlComm.Parameters.AddWithValue("@CreationDate", Date.Now)
-                        sqlComm.Parameters.AddWithValue("@ActivationKey", StnMaster.ActivationKey)
-                        sqlComm.Parameters.AddWithValue("@LicenseKey", StnMaster.LicenseKey)
+                        sqlComm.Parameters.AddWithValue("@ActivationKey", If(CObj(StnMaster.ActivationKey), DBNull.Value))
+                        sqlComm.Parameters.AddWithValue("@LicenseKey", If(CObj(StnMaster.LicenseKey), DBNull.Value))
                         ' Returning inside the Using still disposes the command and the
                         ' connection. Disposal closes the connection, so the Close below is not
                         ' needed on this path.

@@ -127,14 +127,16 @@ namespace System.Data.SqlClient
         public int Size { get; set; }
         public bool IsNullable { get; set; }
 
-        // As SQL Server's client does, a string longer than Size is cut to Size when sent.
+        // As SQL Server's client does, a string longer than Size is cut to Size when sent, and a
+        // parameter whose Value is null (not DBNull) counts as not supplied, so the query fails.
         internal object BoundValue
         {
             get
             {
+                if (Value == null) throw new SqlException("The parameterized query expects the parameter '" + ParameterName + "', which was not supplied.", null);
                 var s = Value as string;
                 if (s != null && Size > 0 && s.Length > Size) return s.Substring(0, Size);
-                return Value ?? DBNull.Value;
+                return Value;
             }
         }
     }

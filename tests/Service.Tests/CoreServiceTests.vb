@@ -284,4 +284,17 @@ Public Class CoreServiceTests
         c.Abort()
     End Sub
 
+    <Fact>
+    Public Sub StationUpdates_WriteNothingAsNull()
+        Dim c = Core(), u = UI(New Events), t = F.Token("Station1")
+        Dim one = c.StationMaster_GetAll(t).StnMasterList.First(Function(s) s.Name = "Station1")
+        one.AuthToken = Nothing
+        Ok(c.StationMaster_Update(t, one))
+        Assert.IsType(Of DBNull)(F.Sql("SELECT AuthToken FROM StationMaster WHERE Name = 'Station1'"))
+        Dim three = u.GetStationList().First(Function(s) s.Name = "Station3")
+        Assert.Null(three.LicenseKey)
+        Assert.True(u.UpdateStation(three))
+        c.Abort() : u.Abort()
+    End Sub
+
 End Class
