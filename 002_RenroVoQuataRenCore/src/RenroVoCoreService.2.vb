@@ -83,9 +83,9 @@ Partial Public Class RenroVoCoreService
                     End If
                 End If
                 ' This event is raised on every path that opened the connection. Its connected
-                ' flag comes from the station lookup, not from the reply's error state.
+                ' flag comes from the reply's error state.
                 AppLogger.LogMsg(LogLevel.Debug, "CabineTRACKCoreService.AuthenticateStation -RaiseEvent ClientConnectionChanged - {0}, isError:{1} ", StationMaster.Name, StationMaster.IsError.ToString)
-                RaiseEvent ClientConnectionChanged(StationMaster, Not StationMaster.IsError)
+                RaiseEvent ClientConnectionChanged(StationMaster, Not reply.IsError)
             Else
                 reply.SetError(ErrorCode.SqlException, "Sql Connection Failed!")
             End If
@@ -240,6 +240,7 @@ Partial Public Class RenroVoCoreService
                                 reply.ClearError()
                             Catch ex As Exception
                                 AppLogger.LogMsg(LogLevel.Warning, "InternalStationMaster_Update - SQL Trans Commit Exception: {0}", ex.Message)
+                                reply.SetError(ErrorCode.SqlException, ex.Message)
                                 Try
                                     ' The rollback after a failed commit has its own handler,
                                     ' so a second failure is logged and not thrown.

@@ -34,6 +34,7 @@ Partial Public Class RenroVoCoreService
         Dim bDone As Boolean = True
         Dim sSQLReason As String = String.Empty
         Dim bExisting As Boolean = False
+        Dim NewLoadStatus As LoadStatus = Nothing
 
         Using cn As New SqlClient.SqlConnection(GetRenroVoSqlConnectionString)
             Dim ErrorMessage As String = ""
@@ -114,14 +115,13 @@ Partial Public Class RenroVoCoreService
                             If _Asset.LoadStatus = "Ready" And Obs.ObsType = Observation.ObservationType.MasterCylinder Then
                                 .LoadStatus = "In Process"
                                 Status.LoadStatus = _Asset.LoadStatus
-                                ' The event fires before _Asset_Update runs and before the commit.
-                                ' Listeners therefore hear of the new status even when the write
-                                ' is later rolled back.
-                                RaiseEvent LoadStatusChanged(Status)
+                                ' The event is raised only after the commit below, so listeners
+                                ' do not hear of a status that is rolled back.
+                                NewLoadStatus = Status
                             ElseIf _Asset.LoadStatus = "In Process" And Obs.ObsType = Observation.ObservationType.LoadLoggedOff Then
                                 .LoadStatus = "Loaded"
                                 Status.LoadStatus = _Asset.LoadStatus
-                                RaiseEvent LoadStatusChanged(Status)
+                                NewLoadStatus = Status
                             End If
                         End With
 
@@ -179,15 +179,17 @@ Partial Public Class RenroVoCoreService
                 If bDone Then
 
                     Try
-                        ' On success the response is cleared and the method jumps past the
-                        ' rollback branch.
+                        ' On success the response is cleared, a load status change is announced
+                        ' and the method jumps past the rollback branch.
                         sqlTrans.Commit()
                         Response.ClearError()
+                        If NewLoadStatus IsNot Nothing Then RaiseEvent LoadStatusChanged(NewLoadStatus)
                         GoTo Cleanup
                     Catch ex As Exception
                         ' A failed commit is followed by a rollback attempt. An error from that
                         ' rollback is only logged.
                         AppLogger.LogMsg(LogLevel.Debug, "LogObservation - SQL Trans Commit Exception: {0}", ex.Message)
+                        Response.SetError(ErrorCode.DatabaseError, ex.Message)
                         Try
                             bDone = False
                             sqlTrans.Rollback()
@@ -324,6 +326,7 @@ Cleanup:
                         GoTo Cleanup
                     Catch ex As Exception
                         AppLogger.LogMsg(LogLevel.Debug, "InternalAssetMaster_Upsert - SQL Trans Commit Exception: {0}", ex.Message)
+                        Response.SetError(ErrorCode.DatabaseError, ex.Message)
                         Try
                             bDone = False
                             sqlTrans.Rollback()
@@ -458,6 +461,7 @@ Cleanup:
                 ' Exceptions are logged at Debug and not rethrown, so the caller always gets an
                 ' Asset back.
                 AppLogger.LogMsg(LogLevel.Debug, "InternalAssetMaster_GetByAssetId - Error:  {0}", ex.Message & vbNewLine & ex.ToString())
+                Response.SetError(ErrorCode.DatabaseError, ex.Message)
                 GoTo Cleanup
 
             Finally
@@ -537,6 +541,7 @@ Cleanup:
 
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.Debug, "InternalAssetMaster_GetByStatus - Error:  {0}", ex.Message & vbNewLine & ex.ToString())
+                Response.SetError(ErrorCode.DatabaseError, ex.Message)
                 GoTo Cleanup
 
             Finally
@@ -616,6 +621,7 @@ Cleanup:
                 ' Exceptions are logged at Debug and not rethrown, so the caller always gets an
                 ' AssetListResp.
                 AppLogger.LogMsg(LogLevel.Debug, "InternalAssetMaster_GetByLoadDate - Error:  {0}", ex.Message & vbNewLine & ex.ToString())
+                Response.SetError(ErrorCode.DatabaseError, ex.Message)
                 GoTo Cleanup
 
             Finally

@@ -58,7 +58,8 @@ Partial Public Class RenroVoCoreService
                         Dim trans As SqlTransaction = conn.BeginTransaction("PrintLabel_Insert")
                         sqlCmd.Transaction = trans
                         ' The error is cleared before the write, so from here the helper's
-                        ' outcome decides the reply. The False branch sets SqlError again.
+                        ' outcome decides the reply. The False branch and a failed commit set
+                        ' SqlError again.
                         resp.ClearError()
 
                         AppLogger.LogMsg(LogLevel.Trace, "InternalPrintLabel_Insert- before 'Update_PrintLabel_Insert': ")
@@ -72,6 +73,7 @@ Partial Public Class RenroVoCoreService
                                 resp.ClearError()
                             Catch tEx As Exception
                                 AppLogger.LogMsg(LogLevel.Warning, "InternalPrintLabel_Insert - SQL Trans Commit Exception: {0}", tEx.Message)
+                                resp.SetError(ErrorCode.SqlError, tEx.Message)
                                 Try
                                     ' Rolling back after a failed commit can itself throw, for
                                     ' example when the transaction is already finished. The
@@ -156,6 +158,7 @@ Partial Public Class RenroVoCoreService
                                 resp.ClearError()
                             Catch tEx As Exception
                                 AppLogger.LogMsg(LogLevel.Warning, "InternalPrintLabel_Update - SQL Trans Commit Exception: {0}", tEx.Message)
+                                resp.SetError(ErrorCode.SqlError, tEx.Message)
                                 Try
                                     trans.Rollback()
                                 Catch tRbEx As Exception
@@ -228,6 +231,7 @@ Partial Public Class RenroVoCoreService
                                 resp.ClearError()
                             Catch tEx As Exception
                                 AppLogger.LogMsg(LogLevel.Warning, "InternalPrintLabel_Delete - SQL Trans Commit Exception: {0}", tEx.Message)
+                                resp.SetError(ErrorCode.SqlError, tEx.Message)
                                 Try
                                     trans.Rollback()
                                 Catch tRbEx As Exception
@@ -276,7 +280,7 @@ Partial Public Class RenroVoCoreService
 
         Using conn As SqlConnection = New SqlConnection(GlobalFunctions.GetRenroVoSqlConnectionString())
             ' Exceptions inside this block are logged and not rethrown. The reply goes back
-            ' with whatever error state resp held when the exception occurred.
+            ' with SqlError and the exception's message.
             Try
 
                 If OpenConnection(conn, "") Then
@@ -300,7 +304,7 @@ Partial Public Class RenroVoCoreService
                                 resp.PrintLabelList = ObjList
                                 ' This depends on the helper leaving ObjList non-Nothing
                                 ' whenever it returns True. Otherwise Count throws, and the
-                                ' outer Catch logs the exception.
+                                ' outer Catch logs the exception and reports SqlError.
                                 resp.PrintLabelCnt = ObjList.Count
                             Else
                                 resp.SetError(ErrorCode.SqlError, errTxt)
@@ -313,6 +317,7 @@ Partial Public Class RenroVoCoreService
 
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.Warning, "InternalPrintLabel_GetByPrintLabel - Error:  {0}", ex.Message & vbNewLine & ex.ToString)
+                resp.SetError(ErrorCode.SqlError, ex.Message)
             End Try
         End Using
 
@@ -370,6 +375,7 @@ Partial Public Class RenroVoCoreService
 
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.Warning, "InternalPrintLabel_GetByReprintLabel - Error:  {0}", ex.Message & vbNewLine & ex.ToString)
+                resp.SetError(ErrorCode.SqlError, ex.Message)
             End Try
         End Using
 
@@ -426,14 +432,15 @@ Partial Public Class RenroVoCoreService
 
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.Warning, "PrintLabel_GetByAssetId - Error:  {0}", ex.Message & vbNewLine & ex.ToString)
+                resp.SetError(ErrorCode.SqlError, ex.Message)
             End Try
         End Using
 
         sw.Stop()
         AppLogger.LogMsg(LogLevel.Trace, "PrintLabel_GetByAssetId: {0}  : {1}ms",
                               ipAddress, sw.ElapsedMilliseconds.ToString)
-        ' Set after the Using block, so even a logged and swallowed exception still gets a
-        ' timestamped reply.
+        ' Set after the Using block, so even a logged exception still gets a timestamped
+        ' reply.
         resp.CurrentTime = DateTime.Now
         Return resp
     End Function

@@ -171,7 +171,7 @@ Partial Public Class RenroVoCoreService
 
                     AppLogger.LogMsg(LogLevel.Debug,
                                      "RenroVoCoreService.InternalStationMaster_GetAll:  Finished;  reply.StnMasterList.Count: {0}",
-                                     Reply.StnMasterList.Count.ToString())
+                                     If(Reply.StnMasterList?.Count, 0).ToString())
 
                     ' If the list could not be read, the reply still holds its initial
                     ' UnknownError, and that is reported here as UnableToSql.
@@ -265,9 +265,9 @@ Partial Public Class RenroVoCoreService
                 AppLogger.LogMsg(LogLevel.Debug,
                                  "CabineTRACKCoreService.AuthenticateStation -RaiseEvent ClientConnectionChanged - {0}, isError:{1} ",
                                  CurrentStation.Name, CurrentStation.IsError.ToString)
-                ' The logged-on flag follows only the station lookup error, not the reply. A key
-                ' mismatch therefore still raises the event with True.
-                RaiseEvent ClientConnectionChanged(CurrentStation, Not CurrentStation.IsError)
+                ' The logged-on flag follows the reply, so a station whose authentication
+                ' failed is announced as logged off.
+                RaiseEvent ClientConnectionChanged(CurrentStation, Not Reply.IsError)
             Else
                 ' No event is raised when the database cannot be opened.
                 Reply.SetError(ErrorCode.UnableToSql, "Sql Connection Failed!")

@@ -47,11 +47,21 @@ Friend Class CoreHost
     End Sub
 
     ''' <summary>
-    ''' A station authenticating through the embedded endpoint, as a reader does.
+    ''' A station coming on-line through the embedded endpoint, as a reader does: the token a
+    ''' successful authentication stores (the licence stand-in validates none), then a status update.
     ''' </summary>
-    Public Sub Authenticate(ActivationKey As String)
+    Public Sub GoOnLine(Station As String)
+        Dim Token As String = Guid.NewGuid().ToString()
+        Using Conn As New SqliteConnection("Data Source=" & Path.Combine(mFolder, "RenroVo_QuataRen.db") & ";Enlist=N")
+            Conn.Open()
+            Using Cmd As New SqliteCommand("UPDATE StationMaster SET AuthToken = @Token WHERE Name = @Name", Conn)
+                Cmd.Parameters.AddWithValue("@Token", Token)
+                Cmd.Parameters.AddWithValue("@Name", Station)
+                Cmd.ExecuteNonQuery()
+            End Using
+        End Using
         Dim Client As New CoreServiceEmbeddedClient(New BasicHttpBinding(), mEmbeddedHost.Description.Endpoints(0).Address)
-        Client.AuthenticateStation(ActivationKey)
+        Client.SetStationStatus(Token, New StationStatus With {.IsEnabled = True})
         Client.Close()
     End Sub
 

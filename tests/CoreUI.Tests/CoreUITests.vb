@@ -98,7 +98,7 @@ Public Class CoreUITests
                 Assert.Equal("S3,S1,S2", Names(Lvw))
                 Assert.Equal("Off-line", Lvw.Items("S2").SubItems(3).Text)
 
-                Core.Authenticate("KEY-S2")
+                Core.GoOnLine("S2")
                 Assert.True(PumpUntil(Function() Lvw.Items("S2")?.SubItems(3).Text = "On-line"), "S2 on-line")
                 Assert.Equal("S3,S1,S2", Names(Lvw))
                 Frm.Close()

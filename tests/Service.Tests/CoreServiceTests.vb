@@ -54,17 +54,21 @@ Public Class CoreServiceTests
     <Fact>
     Public Sub AuthenticateStation_RefusesUnknownKey_UnlicensedStation_And_LicenceThatDoesNotValidate()
         Dim c = Core(), e = Embedded()
+        Dim online = Function(n As String) SystemManager.GetAllStations().First(Function(s) s.Name = n).IsOnLine
         Dim r = c.AuthenticateStation("NO-SUCH-KEY")
         Assert.Equal(ErrorCode.StnNotLicensed, r.ErrCode)
         Assert.Equal("Station Not Licensed", r.ErrMsg)
         r = c.AuthenticateStation("KEY1")
         Assert.Equal(ErrorCode.StnNotLicensed, r.ErrCode)
+        Assert.False(online("Station1"))
         r = e.AuthenticateStation("KEY2")
         Assert.Equal(ErrorCode.ActivationKeyInvalid, r.ErrCode)
         Assert.Equal("Activation Key is Invalid", r.ErrMsg)
         Assert.Null(r.AuthToken)
+        Assert.False(online("Station2"))
         Assert.Equal(ErrorCode.LicenseNotFound, e.AuthenticateStationDorado("NO-SUCH-KEY").ErrCode)
         Assert.Equal(ErrorCode.InvalidLicenseKeyLength, e.AuthenticateStationDorado("KEY2").ErrCode)
+        Assert.False(online("Station2"))
         Assert.IsType(Of DBNull)(F.Sql("SELECT AuthToken FROM StationMaster WHERE Name = 'Station2'"))
         c.Abort() : e.Abort()
     End Sub
