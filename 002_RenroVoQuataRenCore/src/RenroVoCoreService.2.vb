@@ -370,8 +370,8 @@ Partial Public Class RenroVoCoreService
                     If (StationMaster.IsError) Then
                         reply.SetError(StationMaster.ErrCode, StationMaster.ErrMsg)
                     Else
-                        ' The reply object is replaced by the lookup's result; Nothing (no such
-                        ' antenna or a failed query) keeps the "Unknown Failure" default. The
+                        ' The reply object is replaced by the lookup's result; Nothing (a failed
+                        ' query) keeps the "Unknown Failure" default, and NotFound is kept. The
                         ' antenna is searched under the station name found from the token, not
                         ' under a name the caller passes in.
                         reply = If(_AntennaMaster_GetByAnt(StationMaster.Name, AntennaId), reply)
@@ -380,7 +380,7 @@ Partial Public Class RenroVoCoreService
                         If Not reply.IsError Then
                             result = True
                             reply.ClearError()
-                        Else
+                        ElseIf reply.ErrCode <> ErrorCode.NotFound Then
                             'An Error was returned from _AntennaMaster_GetByAnt
                             reply.SetError(ErrorCode.SqlException, "Error Retrieving Antenna Master")
                         End If

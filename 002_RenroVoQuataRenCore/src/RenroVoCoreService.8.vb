@@ -279,10 +279,8 @@ Partial Public Class RenroVoCoreService
                         sqlComm.Parameters.AddWithValue("@AntennaID", AntId)
 
                         Using sqlRead As SqlDataReader = sqlComm.ExecuteReader()
-                            ' The result of Read is not checked. When no row matches, the first
-                            ' column access throws, the Catch logs it and the function returns
-                            ' Nothing. So Nothing means either no such antenna or a failed query.
-                            sqlRead.Read()
+                            ' No matching row answers NotFound; Nothing means a failed query.
+                            If Not sqlRead.Read() Then Return New AntennaMaster(ErrorCode.NotFound, "Antenna Not Found")
                             Dim iMstr As New AntennaMaster
                             With iMstr
                                 ._id = SqlConnectionManager.GetIntegerValue(sqlRead("_id"), 0)
