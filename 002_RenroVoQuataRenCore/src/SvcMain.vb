@@ -51,8 +51,7 @@ Public Class SvcMain
 
     Protected Overrides Sub OnStart(ByVal args() As String)
         ' An exception from any step skips all later steps, so remaining hosts stay closed and
-        ' SystemManager is not started. It is logged and OnStart returns normally, so the service
-        ' still reports started.
+        ' SystemManager is not started. It is logged and thrown on, so the service fails to start.
         Try
             '#Region "Initial Code"
 
@@ -92,6 +91,7 @@ Public Class SvcMain
 
         Catch ex As Exception
             AppLogger.LogMsgUncond(LogLevel.Warning, "RenroVo Customer Core: SvcMain: OnStart Error: {0}", ex.Message)
+            Throw
         End Try
 
     End Sub
