@@ -13,6 +13,17 @@ Module GlobalFunctions
 
     End Function
 
+    ''' <summary>
+    ''' Connection string of the customer database, on the same server and login as the RenroVo database.
+    ''' </summary>
+    Public Function GetCustomerSqlConnectionString() As String
+
+        With App.Configuration
+            Return GetSqlConnectionString(.SQLServer, .SQLCustomerDataSource, .SQLIntegratedSecurity, .SQLUser, .SQLPassword)
+        End With
+
+    End Function
+
     Private Function GetSqlConnectionString(DataSource As String, InitialCatalog As String,
                                             IntegratedSecurity As Boolean, User As String, Password As String) As String
 

@@ -245,7 +245,7 @@ Public Class SystemManager
                     End If
                     mSqlStatus_RenroVoDB.SetState(s.IsOpen, s.ErrMsg)
                 Case "RenroVo_CustomerDataBase"
-                    s.IsOpen = CBool(RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetRenroVoSqlConnectionString()))
+                    s.IsOpen = CBool(RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetCustomerSqlConnectionString()))
                     If s.IsOpen = True Then
                         s.state = ServiceStatus.ServiceState.Open
                     End If

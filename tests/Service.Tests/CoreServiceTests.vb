@@ -48,6 +48,8 @@ Public Class CoreServiceTests
         Assert.Equal({"Station1", "Station2", "Station3"}, u.GetAllStations().Select(Function(s) s.Name).OrderBy(Function(n) n))
         Dim db = u.GetServiceStatuses().First(Function(s) s.ServiceName = "RenroVo_QuataRen")
         Assert.True(db.IsOpen)
+        ' The fixture has no customer database.
+        Assert.False(u.GetServiceStatuses().First(Function(s) s.ServiceName = "RenroVo_CustomerDataBase").IsOpen)
         c.Abort() : e.Abort() : u.Abort()
     End Sub
 
