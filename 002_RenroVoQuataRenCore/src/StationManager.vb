@@ -62,7 +62,9 @@ Public Class StationManager
     ''' </summary>
     Public Function GetStationList() As List(Of StationInfo)
         Dim StationList As List(Of StationInfo) = New List(Of StationInfo)
-        StationList.AddRange(mStnInfoList)
+        SyncLock mStnInfoList
+            StationList.AddRange(mStnInfoList)
+        End SyncLock
         Return (StationList)
     End Function
 
@@ -174,6 +176,7 @@ Public Class StationManager
         RemoveHandler RenroVoCoreService.ClientStatusUpdate, AddressOf ClientStatusUpdate
         RemoveHandler RenroVoCoreService.ClientTransactionReceived, AddressOf ClientTransactionReceived
         RemoveHandler RenroVoCoreService.ClientConnectionChanged, AddressOf ClientConnectionChanged
+        mCheckForIdleStationsTimer?.Dispose()
 
         CloseAllStations()
 
@@ -257,7 +260,6 @@ Public Class StationManager
                             End If
 
                             ' Station Name Match
-                            RaiseEvent StationChanged(StationEventType.Modified, lstn)
                             Match = True
 
                             Exit For
