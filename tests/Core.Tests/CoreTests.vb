@@ -18,6 +18,12 @@ Public Class CoreTests
     End Sub
 
     <Fact>
+    Public Sub ObservationWithoutOptionalTextConvertsToText()
+        Dim Obs As New Observation()
+        Assert.Equal(Obs.ObservationTime.ToString() & ", , , , , , , , 0, Unknown, , 0, )", Obs.ToString())
+    End Sub
+
+    <Fact>
     Public Sub ObservationTypeCodesRoundTripAndUnknownCodesGiveUnknown()
         Dim Obs As New Observation()
         ' Every type with a code gets it back; "?" (no code) reads as Unknown.
