@@ -26,15 +26,16 @@ Public Class CoreClientControl
 
     Dim ConnectRetryTime_ms As Integer = CONNECT_RETRY_TIME_MS_DEFAULT
     Dim mEPName As String = "netTcp_CoreMain"
-    Dim mRemoteUri As String = "net.tcp://localhost:20051/RenroVo/Core"
+    Dim mRemoteUri As String
     Dim mCoreClient As CoreClient
     Dim mInstance As InstanceContext
     Dim mActivationKey As String
     ''' <summary>
-    ''' Starting with a response object means Authenticate can lock it and read ErrCode before the
-    ''' first sign-in.
+    ''' Starting with a response object means Authenticate can read ErrCode before the first
+    ''' sign-in. Authenticate replaces it, so mAuthLock, not the response, guards it.
     ''' </summary>
     Dim mAuthResp As CoreAuthResponse = New CoreAuthResponse(ErrorCode.Unknown, "")
+    Dim mAuthLock As Object = New Object()
     Dim mAuthToken As String
     Dim mAntennas As String
 
@@ -97,6 +98,7 @@ Public Class CoreClientControl
             LogMsg(LogLevel.Diag, "CoreClientControl.Init - End")
         Catch ex As Exception
             LogMsg(LogLevel.Eror, "Error in CoreClientControl.Init:  error: {0}", ex.Message & ControlChars.CrLf & ex.ToString)
+            Throw
         End Try
     End Sub
 
@@ -320,8 +322,8 @@ Public Class CoreClientControl
         Dim WaitHandles As WaitHandle() = New WaitHandle() {mStationStatusEvent, mTagObsQueue.WaitDequeue, mRetryAuthorizationEvent, mCoreChangedEvent, ShutdownEvent}
         Dim ShutDown As Boolean = False
         Dim _Connected As Boolean = False
-        ' Before the first connection the loop wakes at least every 5 s. After the first connected
-        ' pass it is set to 15 s and stays there.
+        ' While not connected the loop wakes at least every 5 s. Each connected pass sets it to
+        ' 15 s, and a drop sets it back to 5 s.
         Dim timeoutMS As Integer = CONNECT_RETRY_TIME_MS_DEFAULT
         Dim ConnectStopWatch As Stopwatch = New Stopwatch()
         ' A 1 ms delay makes the first sign-in attempt run on the first pass, because the 10 ms
@@ -343,15 +345,16 @@ Public Class CoreClientControl
                     End If
                 Else
                     ' Restart and failed calls signal this event. The channel is closed and
-                    ' rebuilt from mEPName, and the stopwatch restarts, so the next sign-in waits
-                    ' ConnectRetryTime_ms.
+                    ' rebuilt from mEPName and mRemoteUri, and the stopwatch restarts, so the next
+                    ' sign-in waits ConnectRetryTime_ms.
                     If (mCoreChangedEvent.WaitOne(0)) Then
+                        ' CloseComm sets the event again, so the reset must follow it.
                         CloseComm()
                         mCoreChangedEvent.Reset()
                         RaiseEvent ConnectionStatusChanged(Me, False)
                         ' CloseComm leaves mCoreClient as Nothing, so a new client must exist
                         ' before anything locks on it or calls it.
-                        mCoreClient = New CoreClient(mInstance, mEPName)
+                        mCoreClient = If(String.IsNullOrWhiteSpace(mRemoteUri), New CoreClient(mInstance, mEPName), New CoreClient(mInstance, mEPName, mRemoteUri))
                         ConnectStopWatch = Stopwatch.StartNew()
                     End If
 
@@ -363,6 +366,7 @@ Public Class CoreClientControl
                             ConnectStopWatch = Stopwatch.StartNew()
                             RaiseEvent ConnectionStatusChanged(Me, False)
                             _Connected = False
+                            timeoutMS = CONNECT_RETRY_TIME_MS_DEFAULT
                         End If
 
                         If ConnectStopWatch.ElapsedMilliseconds > ConnectRetryTime_ms Then
@@ -556,7 +560,7 @@ Public Class CoreClientControl
     End Function
 
     Private Function IsAuthorized() As Boolean
-        SyncLock mAuthResp
+        SyncLock mAuthLock
             Return mAuthResp IsNot Nothing AndAlso Not mAuthResp.IsError
         End SyncLock
     End Function
@@ -598,10 +602,11 @@ Public Class CoreClientControl
             Try : mCoreClient.Abort() : Catch : End Try
         Finally
             ' After this the client is always Nothing, and the token is cleared below, until a new
-            ' client is built.
+            ' client is built. mCoreChangedEvent asks the thread to build it.
             mCoreClient = Nothing
         End Try
         mAuthToken = Nothing
+        mCoreChangedEvent.Set()
     End Sub
 
     Private Function Authenticate() As Boolean
@@ -610,16 +615,17 @@ Public Class CoreClientControl
             ' The earlier code is read first, so AuthenticationChanged is raised only when the
             ' code changes.
             Dim _PrevErrCode = mAuthResp.ErrCode
-            SyncLock mAuthResp
+            SyncLock mAuthLock
                 LogMsg(LogLevel.Diag, "CoreClientControl.Authenticate - Endpong: {0} ", mCoreClient.Endpoint.Address.ToString)
 
                 Try
-                    ' If the call throws, mAuthResp keeps its earlier response, and the result and
-                    ' token below repeat that earlier outcome.
+                    ' If the call throws, the sign-in has failed with NoResponse and the thread
+                    ' rebuilds the client.
                     mAuthResp = mCoreClient.AuthenticateStation(mActivationKey)
                 Catch ex As Exception
                     LogMsg(LogLevel.Diag, "CoreClientControl.Authenticate - Failed to Authenticate Station: {0} ", ex)
-
+                    mAuthResp = New CoreAuthResponse(ErrorCode.NoResponse, ex.Message)
+                    mCoreChangedEvent.Set()
                 End Try
                 res = (Not mAuthResp.IsError)
                 mAuthToken = mAuthResp.AuthToken

@@ -148,6 +148,8 @@ Public Class CoreUIClientControl
                             swConnectionup = Stopwatch.StartNew()
                             RaiseEvent ConnectionStatusChanged(Me, False)
                             IsSubscried = False
+                            ' Back to the retry wait until connected again.
+                            wt = CONNECT_RETRY_TIME_MS_DEFAULT
                         End If
                         ' cause the "retry Connect to wait ConnectRetryTime milliseconds
                         If (swConnectionup.ElapsedMilliseconds > Me.ConnectRetryTime_ms) Then
