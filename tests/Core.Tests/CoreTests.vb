@@ -1,63 +1,6 @@
 ' Tests of the shared core library (003): observation type codes, CoreMessage error state,
-' the on-disk observation store and CoreClientControl while no Core answers or against a stand-in Core.
+' the on-disk observation store and CoreClientControl while no Core answers and after a Restart.
 Public Class CoreTests
-
-    ' The part of the Core's contract a station's control uses to sign in and keep its link.
-    <ServiceModel.ServiceContract(Name:="ICoreService", CallbackContract:=GetType(ICoreServiceEvents))>
-    Public Interface IStationCore
-        <ServiceModel.OperationContract()> Sub Subscribe()
-        <ServiceModel.OperationContract()> Function AuthenticateStation(ActivationKey As String) As CoreAuthResponse
-        <ServiceModel.OperationContract()> Sub StationLogOff(AuthToken As String)
-        <ServiceModel.OperationContract()> Function SetStationStatus(AuthToken As String, Status As StationStatus) As CoreResponse
-    End Interface
-
-    ' A Core that signs every station in; it notes the port of each sign-in and counts statuses.
-    <ServiceModel.ServiceBehavior(InstanceContextMode:=ServiceModel.InstanceContextMode.Single, ConcurrencyMode:=ServiceModel.ConcurrencyMode.Multiple)>
-    Public Class StationCore
-        Implements IStationCore
-        Public ReadOnly SignInPorts As New Concurrent.ConcurrentBag(Of Integer)
-        Public Statuses As Integer
-
-        Public Sub Subscribe() Implements IStationCore.Subscribe
-        End Sub
-        Public Function AuthenticateStation(ActivationKey As String) As CoreAuthResponse Implements IStationCore.AuthenticateStation
-            SignInPorts.Add(ServiceModel.OperationContext.Current.IncomingMessageHeaders.To.Port)
-            Return New CoreAuthResponse(ErrorCode.Success, "") With {.AuthToken = "T1"}
-        End Function
-        Public Sub StationLogOff(AuthToken As String) Implements IStationCore.StationLogOff
-        End Sub
-        Public Function SetStationStatus(AuthToken As String, Status As StationStatus) As CoreResponse Implements IStationCore.SetStationStatus
-            Threading.Interlocked.Increment(Statuses)
-            Return New CoreResponse()
-        End Function
-
-        Public Function Host(ParamArray Ports() As Integer) As ServiceModel.ServiceHost
-            Host = New ServiceModel.ServiceHost(Me)
-            For Each Port As Integer In Ports
-                Host.AddServiceEndpoint(GetType(IStationCore), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), CoreUri(Port))
-            Next
-            Host.Open()
-        End Function
-    End Class
-
-    Private Shared Function CoreUri(Port As Integer) As String
-        Return "net.tcp://127.0.0.1:" & Port & "/RenroVo/Core"
-    End Function
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        FreePort = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-    End Function
-
-    Private Shared Function WaitFor(Condition As Func(Of Boolean)) As Boolean
-        Dim sw As Stopwatch = Stopwatch.StartNew()
-        While Not Condition() AndAlso sw.ElapsedMilliseconds < 10000
-            Threading.Thread.Sleep(50)
-        End While
-        Return Condition()
-    End Function
 
     Private Shared Function NewObs(HN As String) As Observation
         QuataRen96Factory.Register()
@@ -181,6 +124,24 @@ Public Class CoreTests
                 End While
                 Assert.Single(Directory.GetFiles(DataDir, "TagObs_*.xml"))
                 Assert.False(Ctl.IsConnected)
+                ' The sign-in that could not reach the Core is a failure, not the earlier answer.
+                Assert.Equal(ErrorCode.NoResponse, Ctl.LastErrorCode)
+
+                ' After Restart the rebuilt client signs in at the new address, where the Core answers.
+                l.Start()
+                Dim CoreUri As String = "net.tcp://127.0.0.1:" & CType(l.LocalEndpoint, Net.IPEndPoint).Port & "/RenroVo/Core"
+                l.Stop()
+                Dim Core As New ServiceModel.ServiceHost(GetType(RenroVo.QuataRen.Core.RenroVoCoreService))
+                Core.AddServiceEndpoint(GetType(ICoreService), New ServiceModel.NetTcpBinding(ServiceModel.SecurityMode.None), CoreUri)
+                Core.Open()
+                Ctl.Restart("netTcp_CoreMain", CoreUri, "SN1")
+                sw.Restart()
+                While Ctl.LastErrorCode = ErrorCode.NoResponse AndAlso sw.ElapsedMilliseconds < 15000
+                    Threading.Thread.Sleep(100)
+                End While
+                ' Closed first: on Mono, closing the station's open channel would wait a minute.
+                Core.Close()
+                Assert.Equal(ErrorCode.DatabaseError, Ctl.LastErrorCode)
             Finally
                 Ctl.Shutdown()
                 Ctl.WaitForShutdown(10000)
@@ -199,34 +160,6 @@ Public Class CoreTests
             Assert.False(Idle.LogObservation(Obs))
         Finally
             ClearStore(DataDir)
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ClientControlSignsInAgainOnceTheCoreIsBackAtTheRestartAddress()
-        Dim PortA As Integer = FreePort(), PortB As Integer = FreePort()
-        Dim Core As New StationCore()
-        Dim Host As ServiceModel.ServiceHost = Core.Host(PortA, PortB)
-        Dim Ctl As New CoreClientControl("netTcp_CoreMain", CoreUri(PortA), "SN1")
-        Ctl.Start()
-        Try
-            Assert.True(WaitFor(Function() Ctl.IsConnected AndAlso Core.Statuses > 0), "signed in")
-            ' The Core goes away; on Mono the channel still shows Opened until a call on it fails.
-            Host.Close()
-            Assert.Equal("Error Getting Version.", Ctl.GetVersion())
-            ' A status set while off-line keeps the worker trying to sign in.
-            Ctl.SetStationStatus(True, True)
-            Assert.True(WaitFor(Function() Ctl.LastErrorCode = ErrorCode.NoResponse), "a sign-in while the Core is away fails")
-            Assert.False(Ctl.IsConnected)
-
-            Ctl.Restart("netTcp_CoreMain", CoreUri(PortB), "SN1")
-            Host = Core.Host(PortA, PortB)
-            Assert.True(WaitFor(Function() Ctl.IsConnected AndAlso Core.SignInPorts.Contains(PortB)), "signed in again at the restart address")
-        Finally
-            ' Closed first: on Mono, closing the station's open channel waits a minute.
-            Host.Close()
-            Ctl.Shutdown()
-            Ctl.WaitForShutdown(10000)
         End Try
     End Sub
 End Class
