@@ -5,7 +5,6 @@ Imports RenleTro.Logger.AppLogger
 Imports RenleTro.Utility.StringTools
 Imports RenleTro.Utility.EventLogging
 Imports RenleTro.QuataRen.Core
-Imports RenroVo.QuataRen.TagStructure
 
 Partial Public Class RenroVoCoreService
     Implements ICoreService
@@ -221,7 +220,7 @@ Partial Public Class RenroVoCoreService
                                 ' -32768..32767. That exception is caught below, and the method
                                 ' then returns False.
                                 _Inv.TagFilterValue = CShort(GetIntegerValue(SqlRdr("TagFilterValue"), 1))
-                                _Inv.TagType = CType([Enum].Parse(GetType(QuataRen96.TagType), GetStringValue(SqlRdr("TagType"), "Unknown", True)), QuataRen96.TagType)
+                                _Inv.TagType = Asset.TagTypeFromString(GetStringValue(SqlRdr("TagType"), "Unknown", True))
                                 _Inv.AssetId = GetStringValue(SqlRdr("AssetId"), "Unknown", False)
                                 _Inv.CreateDate = GetDateValue(SqlRdr("CreateDate"), Arbitrary)
 
@@ -367,7 +366,7 @@ Partial Public Class RenroVoCoreService
                                 ' Default 1 for a null TagFilterValue. Values outside the Int16
                                 ' range throw here, which ends the read with False.
                                 _Asset.TagFilterValue = CShort(GetIntegerValue(SqlRdr("TagFilterValue"), 1))
-                                _Asset.TagType = CType([Enum].Parse(GetType(QuataRen96.TagType), GetStringValue(SqlRdr("TagType"), "Unknown", True)), QuataRen96.TagType)
+                                _Asset.TagType = Asset.TagTypeFromString(GetStringValue(SqlRdr("TagType"), "Unknown", True))
                                 _Asset.AssetId = GetStringValue(SqlRdr("AssetId"), "Unknown", False)
                                 _Asset.CreateDate = GetDateValue(SqlRdr("CreateDate"), Arbitrary)
 

@@ -4,7 +4,6 @@ Imports RenleTro.Logger
 Imports RenleTro.QuataRen.Core
 Imports RenleTro.Data
 Imports RenleTro.QuataRen.Core.Utilities
-Imports RenroVo.QuataRen.TagStructure
 
 Partial Public Class RenroVoCoreService
     Implements RenleTro.QuataRen.Core.ICoreService
@@ -68,7 +67,7 @@ Partial Public Class RenroVoCoreService
                             ' CShort throws OverflowException for a value outside the Short
                             ' range. One such row fails the whole call, not just that asset.
                             newObj.TagFilterValue = CShort(SqlConnectionManager.GetIntegerValue(sqlRdr("TagFilterValue"), 1))
-                            newObj.TagType = CType([Enum].Parse(GetType(QuataRen96.TagType), SqlConnectionManager.GetStringValue(sqlRdr("TagType"), "Unknown", True)), QuataRen96.TagType)
+                            newObj.TagType = Asset.TagTypeFromString(SqlConnectionManager.GetStringValue(sqlRdr("TagType"), "Unknown", True))
                             newObj.AssetId = SqlConnectionManager.GetStringValue(sqlRdr("AssetId"), "Unknown", False)
                             ' Missing dates come back as _origDate rather than Nothing, so
                             ' callers must treat _origDate as "no date".

@@ -99,4 +99,11 @@ Public Class Asset
     Public Shared Function TagTypeToString(ByVal TagType As QuataRen96.TagType) As String
         Return TagType.ToString()
     End Function
+
+    ''' <summary>
+    ''' TagType from the text of the TagType column, as TagTypeToString writes it.
+    ''' </summary>
+    Public Shared Function TagTypeFromString(ByVal Text As String) As QuataRen96.TagType
+        Return CType([Enum].Parse(GetType(QuataRen96.TagType), Text), QuataRen96.TagType)
+    End Function
 End Class
