@@ -60,13 +60,13 @@ Partial Public Class RenroVoCoreService
 
                 ' Get Master Asset from Observed Tag
                 Dim _Asset As Asset = Nothing
-                ' When the EPC cannot be converted, nof stays Nothing. The observation is still
+                ' When the EPC cannot be converted, TagStruct stays Nothing. The observation is still
                 ' logged, but no asset is read or written.
-                Dim nof As QuataRen96 = QuataRen96.TryConvertTagHexToQuataRen96(Obs.EPCData)
-                If nof IsNot Nothing Then
+                Dim TagStruct As QuataRen96 = QuataRen96.TryConvertTagHexToQuataRen96(Obs.EPCData)
+                If TagStruct IsNot Nothing Then
                     ' bExisting holds the lookup's return value. Whether the asset was actually
                     ' found is carried by _Asset.IsError.
-                    bExisting = _Asset_GetByAssetId(cn, nof.HN, _Asset, sSQLReason)
+                    bExisting = _Asset_GetByAssetId(cn, TagStruct.HN, _Asset, sSQLReason)
                 End If
 
 
@@ -90,7 +90,7 @@ Partial Public Class RenroVoCoreService
 
 
                 ' Update Asset Master if we have one
-                If bDone AndAlso nof IsNot Nothing Then
+                If bDone AndAlso TagStruct IsNot Nothing Then
 
                     ' Any reading of a found asset sets Status to "Reprinted", whatever the
                     ' observation type.
@@ -100,8 +100,8 @@ Partial Public Class RenroVoCoreService
                             ' Update Last Seen Prop
                             .LastSeenStation = _StationMaster.Name
                             .LastSeen = Now
-                            .Location = nof.PlantNum.ToString
-                            .TagType = nof.Tag_Type
+                            .Location = TagStruct.PlantNum.ToString
+                            .TagType = TagStruct.Tag_Type
                             .Status = "Reprinted"
                             .TimeStamp = Now
 
@@ -135,12 +135,12 @@ Partial Public Class RenroVoCoreService
                         With _NewAsset
                             .RFIDEPC = Obs.EPCData
                             .RFIDTID = Obs.SerializedTID
-                            ' The enclosing branch already requires nof, so this test always
+                            ' The enclosing branch already requires TagStruct, so this test always
                             ' passes.
-                            If nof IsNot Nothing Then
-                                .TagFilterValue = nof.FilterValue
-                                .TagType = nof.Tag_Type
-                                .AssetId = nof.HN
+                            If TagStruct IsNot Nothing Then
+                                .TagFilterValue = TagStruct.FilterValue
+                                .TagType = TagStruct.Tag_Type
+                                .AssetId = TagStruct.HN
                             End If
 
                             ' If Tag Printed AssetCreateDate is when tag was made
@@ -151,10 +151,10 @@ Partial Public Class RenroVoCoreService
                             End If
 
                             ' Update Last Seen Prop
-                            .HN = nof.HN
+                            .HN = TagStruct.HN
                             .LastSeenStation = _StationMaster.Name
                             .LastSeen = Now
-                            .Location = nof.PlantNum.ToString
+                            .Location = TagStruct.PlantNum.ToString
                             .Description = ""
                             .Notes = ""
                             .Status = ""

@@ -15,14 +15,14 @@ Partial Public Class RenroVoCoreService
 
 
     ''' <summary>
-    ''' Get Data from ObservationLog local database by RecordId
+    ''' Get Data from ObservationLog local database by station name
     ''' </summary>
     ''' <param name="Station">Station name passed as a query parameter</param>
     ''' <param name="RFIDTagReadInfoList">A List of TagInfo that will be loaded with the Data</param>
-    Private Function _GetRFIDTagObsvInfoByRecordId(ByVal SqlConn As SqlClient.SqlConnection, Station As String, ByRef RFIDTagReadInfoList As List(Of RFIDTagReadInfo)
+    Private Function _GetRFIDTagObsvInfoByStation(ByVal SqlConn As SqlClient.SqlConnection, Station As String, ByRef RFIDTagReadInfoList As List(Of RFIDTagReadInfo)
                                        ) As Boolean
 
-        _GetRFIDTagObsvInfoByRecordId = False
+        _GetRFIDTagObsvInfoByStation = False
         ' The list is always replaced, so whatever the caller passed in is dropped. No
         ' matching rows or an early exception leaves an empty list.
         RFIDTagReadInfoList = New List(Of RFIDTagReadInfo)
@@ -74,7 +74,7 @@ Partial Public Class RenroVoCoreService
                         ' The result becomes True once at least one row has been added. If an
                         ' exception stops the loop part way, the list keeps the rows already
                         ' read, and the result can still be True.
-                        _GetRFIDTagObsvInfoByRecordId = True
+                        _GetRFIDTagObsvInfoByStation = True
 
                     Loop
 

@@ -310,7 +310,7 @@ Partial Public Class RenroVoCoreService
                         ' The Station argument names the station whose observations are read. The routine fills
                         ' the reply's existing list, which is why that list's Count can be
                         ' read right after.
-                        result = _GetRFIDTagObsvInfoByRecordId(SQLConn, Station, reply.RFIDTagReadInfoList)
+                        result = _GetRFIDTagObsvInfoByStation(SQLConn, Station, reply.RFIDTagReadInfoList)
                         AppLogger.LogMsg(LogLevel.Debug, "After _GetRFIDTagReadInfo:  result={1} - reply.RFIDTagReadInfoList.count: {0} ", reply.RFIDTagReadInfoList.Count.ToString, result.ToString)
                         ' A query failure and an empty result give different codes:
                         ' SqlException for the first, NoRecords for zero rows.

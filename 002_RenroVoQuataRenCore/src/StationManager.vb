@@ -410,13 +410,13 @@ Public Class StationManager
             ' Cutoff is now minus 45 s. An online station whose last transaction is at or before
             ' the cutoff counts as lost. For example, with now = T, a station last heard at T-45 s
             ' goes offline and one heard at T-44 s stays online.
-            Dim ThreadTimeout As Date = Date.Now.AddMilliseconds(-STATION_IDLE_TIMEOUT)
+            Dim IdleCutoff As Date = Date.Now.AddMilliseconds(-STATION_IDLE_TIMEOUT)
 
 
             SyncLock mStnInfoList
                 For Each StnInfo As StationInfo In mStnInfoList
                     If StnInfo.IsOnLine Then
-                        If StnInfo.LastTxTime.CompareTo(ThreadTimeout) <= 0 Then
+                        If StnInfo.LastTxTime.CompareTo(IdleCutoff) <= 0 Then
                             RenroVoCoreService.ClearAuthToken(StnInfo.StnMaster)
 
                             'Set the Status to Off-Line
