@@ -36,7 +36,7 @@ Partial Public Class RenroVoCoreService
             SqlCmd.Parameters.Clear()
 
             SqlCmd.Parameters.Add(AsSqlParameter("@AssetID", TheAsset.AssetId, 50, False))
-            SqlCmd.Parameters.Add(AsSqlParameter("@TagType", CStr(Asset.TagTypeToString(TheAsset.TagType)), 10, True))
+            SqlCmd.Parameters.Add(AsSqlParameter("@TagType", Asset.TagTypeToString(TheAsset.TagType), 10, True))
             SqlCmd.Parameters.Add(AsSqlParameter("@TagFilterValue", CInt(TheAsset.TagFilterValue)))
             SqlCmd.Parameters.Add(AsSqlParameter("@RFIDEPC", TheAsset.RFIDEPC, 60, False))
             SqlCmd.Parameters.Add(AsSqlParameter("@RFIDTID", TheAsset.RFIDTID, 60, True))

@@ -128,8 +128,7 @@ Partial Public Class RenroVoCoreService
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@Portal", Obs.Portal, 18, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@Antenna", Obs.Antenna))
             ' ObsType is stored in its string form, limited to 5 characters.
-            Dim meh As String = Observation.ObservationTypeToString(Obs.ObsType)
-            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@ObsType", meh, 5, False))
+            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@ObsType", Observation.ObservationTypeToString(Obs.ObsType), 5, False))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@UserId", Obs.UserId, 10, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@ErrorCode", Obs.ErrorCode))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@Code1", Obs.Code1, 30, True))
@@ -328,7 +327,7 @@ Partial Public Class RenroVoCoreService
 
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@AssetID", TheAsset.AssetId, 50, False))
             AppLogger.LogMsg(LogLevel.Trace, "The Tag Type Is: {0}", TheAsset.TagType)
-            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@TagType", CStr(Asset.TagTypeToString(TheAsset.TagType)), 10, True))
+            SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@TagType", Asset.TagTypeToString(TheAsset.TagType), 10, True))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@TagFilterValue", TheAsset.TagFilterValue))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@RFIDEPC", TheAsset.RFIDEPC, 60, False))
             SqlCmd.Parameters.Add(SqlConnectionManager.AsSqlParameter("@RFIDTID", TheAsset.RFIDTID, 60, True))

@@ -80,7 +80,7 @@ Partial Public Class RenroVoCoreService
     ''' The connection is opened only as a probe and closed at once. As a side effect,
     ''' OpenConnection updates the tracked state of a matching database.
     ''' </summary>
-    Friend Shared Function CheckSQLConnection(ConnectionStr As String)
+    Friend Shared Function CheckSQLConnection(ConnectionStr As String) As Boolean
         Dim retVal As Boolean = False
         Using conn = New SqlClient.SqlConnection(ConnectionStr)
             retVal = OpenConnection(conn)

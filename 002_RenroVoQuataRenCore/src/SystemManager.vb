@@ -237,7 +237,7 @@ Public Class SystemManager
         For Each s In SqlList
             Select Case s.ServiceName
                 Case "RenroVo_QuataRen"
-                    s.IsOpen = CBool(RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetRenroVoSqlConnectionString()))
+                    s.IsOpen = RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetRenroVoSqlConnectionString())
                     ' State is only set here when the check succeeds. A failed check leaves
                     ' the earlier state unchanged.
                     If s.IsOpen = True Then
@@ -245,7 +245,7 @@ Public Class SystemManager
                     End If
                     mSqlStatus_RenroVoDB.SetState(s.IsOpen, s.ErrMsg)
                 Case "RenroVo_CustomerDataBase"
-                    s.IsOpen = CBool(RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetCustomerSqlConnectionString()))
+                    s.IsOpen = RenroVoCoreService.CheckSQLConnection(GlobalFunctions.GetCustomerSqlConnectionString())
                     If s.IsOpen = True Then
                         s.state = ServiceStatus.ServiceState.Open
                     End If
