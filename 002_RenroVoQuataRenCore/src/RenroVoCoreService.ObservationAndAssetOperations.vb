@@ -127,7 +127,7 @@ Partial Public Class RenroVoCoreService
 
                         ' Update Asset Master
                         bDone = _Asset_Update(cmd, _Asset, sSQLReason)
-                    ElseIf _Asset IsNot Nothing AndAlso _Asset.IsError AndAlso _Asset.ErrCode = 5 Then
+                    ElseIf _Asset IsNot Nothing AndAlso _Asset.IsError AndAlso _Asset.ErrCode = ErrorCode.NotFound Then
                         ' New Tag has been inserted, ie need to enter a new Asset Master Record
                         ' Add this Asset
                         Dim _NewAsset As New Asset()
