@@ -27,22 +27,22 @@ Module GlobalFunctions
     Private Function GetSqlConnectionString(DataSource As String, InitialCatalog As String,
                                             IntegratedSecurity As Boolean, User As String, Password As String) As String
 
-        Dim sqlConnection As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
+        Dim ConnStrBuilder As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
 
-        sqlConnection.ApplicationName = My.Application.Info.ProductName
-        sqlConnection.ConnectTimeout = 5
-        sqlConnection.DataSource = DataSource
-        sqlConnection.InitialCatalog = InitialCatalog
+        ConnStrBuilder.ApplicationName = My.Application.Info.ProductName
+        ConnStrBuilder.ConnectTimeout = 5
+        ConnStrBuilder.DataSource = DataSource
+        ConnStrBuilder.InitialCatalog = InitialCatalog
 
         If IntegratedSecurity Then
-            sqlConnection.IntegratedSecurity = True
+            ConnStrBuilder.IntegratedSecurity = True
         Else
-            sqlConnection.IntegratedSecurity = False
-            sqlConnection.UserID = User
-            sqlConnection.Password = Password
+            ConnStrBuilder.IntegratedSecurity = False
+            ConnStrBuilder.UserID = User
+            ConnStrBuilder.Password = Password
         End If
 
-        Return sqlConnection.ConnectionString
+        Return ConnStrBuilder.ConnectionString
 
     End Function
 
