@@ -163,19 +163,17 @@ Partial Public Class frmEditStation
   End Function
 
   Private Function ValidateControls() As Boolean
-    Dim IsOK As Boolean
     Dim StnName As String = Me.txtName.Text.Trim()
 
     If Me.txtName.Enabled Then
-      For Each typed As StationMaster In mStnList
-        If (StnName = typed.Name) Then
+      For Each Station As StationMaster In mStnList
+        If (StnName = Station.Name) Then
           MessageBox.Show(String.Format("Station Name '{0}' is already defined.", StnName), "Validation Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
           Return False
         End If
       Next
     End If
-    IsOK = True
-    Return IsOK
+    Return True
   End Function
   Private Sub GetDataFromFormControls()
     If mValidator.AllControlsAreValid Then
