@@ -30,7 +30,7 @@ Partial Class frmEditStation
         Me.rtxActivationKey = New System.Windows.Forms.RichTextBox()
         Me.rtxLicenseKey = New System.Windows.Forms.RichTextBox()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.lblDescription = New System.Windows.Forms.Label()
+        Me.lblLicenseKey = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.txtDescription = New System.Windows.Forms.TextBox()
         Me.lblTampDelay = New System.Windows.Forms.Label()
@@ -150,16 +150,16 @@ Partial Class frmEditStation
         Me.Label1.TabIndex = 11
         Me.Label1.Text = "&Activation Key:"
         '
-        'lblDescription
+        'lblLicenseKey
         '
-        Me.lblDescription.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.lblLicenseKey.Anchor = CType(((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.lblDescription.AutoSize = True
-        Me.lblDescription.Location = New System.Drawing.Point(27, 293)
-        Me.lblDescription.Name = "lblDescription"
-        Me.lblDescription.Size = New System.Drawing.Size(68, 13)
-        Me.lblDescription.TabIndex = 12
-        Me.lblDescription.Text = "&License Key:"
+        Me.lblLicenseKey.AutoSize = True
+        Me.lblLicenseKey.Location = New System.Drawing.Point(27, 293)
+        Me.lblLicenseKey.Name = "lblLicenseKey"
+        Me.lblLicenseKey.Size = New System.Drawing.Size(68, 13)
+        Me.lblLicenseKey.TabIndex = 12
+        Me.lblLicenseKey.Text = "&License Key:"
         '
         'Label2
         '
@@ -331,7 +331,7 @@ Partial Class frmEditStation
         Me.Controls.Add(Me.rtxActivationKey)
         Me.Controls.Add(Me.rtxLicenseKey)
         Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.lblDescription)
+        Me.Controls.Add(Me.lblLicenseKey)
         Me.Controls.Add(Me.lblName)
         Me.Controls.Add(Me.txtName)
         Me.Controls.Add(Me.lblIPAddress)
@@ -364,7 +364,7 @@ Partial Class frmEditStation
     Friend WithEvents rtxActivationKey As System.Windows.Forms.RichTextBox
     Friend WithEvents rtxLicenseKey As System.Windows.Forms.RichTextBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents lblDescription As System.Windows.Forms.Label
+    Friend WithEvents lblLicenseKey As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents txtDescription As System.Windows.Forms.TextBox
     Friend WithEvents lblTampDelay As System.Windows.Forms.Label
