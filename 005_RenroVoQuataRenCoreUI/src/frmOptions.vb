@@ -60,20 +60,20 @@ Public Class frmOptions
     ''' Opens a connection built from the fields on screen, as the Core builds its own.
     ''' </summary>
     Private Sub btnRenroVoTestSqlConnectionString_Click(sender As Object, e As EventArgs) Handles btnRenroVoTestSqlConnectionString.Click
-        Dim sqlConnection As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
+        Dim ConnStrBuilder As SqlConnectionStringBuilder = New SqlConnectionStringBuilder()
 
-        sqlConnection.ApplicationName = My.Application.Info.ProductName
-        sqlConnection.ConnectTimeout = 5
-        sqlConnection.DataSource = Me.txtRenroVoSQLDataSource.Text.Trim()
-        sqlConnection.InitialCatalog = Me.txtRenroVoInitialCatalog.Text.Trim()
-        sqlConnection.IntegratedSecurity = Not Me.chkRenroVoUseSqlLogin.Checked
+        ConnStrBuilder.ApplicationName = My.Application.Info.ProductName
+        ConnStrBuilder.ConnectTimeout = 5
+        ConnStrBuilder.DataSource = Me.txtRenroVoSQLDataSource.Text.Trim()
+        ConnStrBuilder.InitialCatalog = Me.txtRenroVoInitialCatalog.Text.Trim()
+        ConnStrBuilder.IntegratedSecurity = Not Me.chkRenroVoUseSqlLogin.Checked
         If Me.chkRenroVoUseSqlLogin.Checked Then
-            sqlConnection.UserID = Me.txtRenroVoSqlUser.Text.Trim()
-            sqlConnection.Password = Me.txtRenroVoSQLPassword.Text
+            ConnStrBuilder.UserID = Me.txtRenroVoSqlUser.Text.Trim()
+            ConnStrBuilder.Password = Me.txtRenroVoSQLPassword.Text
         End If
 
         Try
-            Using Conn As New SqlConnection(sqlConnection.ConnectionString)
+            Using Conn As New SqlConnection(ConnStrBuilder.ConnectionString)
                 Conn.Open()
             End Using
             MessageBox.Show("The connection opened.", "Success", MessageBoxButtons.OK, MessageBoxIcon.Information)
