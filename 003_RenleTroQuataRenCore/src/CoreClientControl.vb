@@ -486,10 +486,9 @@ Public Class CoreClientControl
                         timeoutMS = CLIENT_IDLE_TIME_MS
                     End If
 
-                    ' 258 is WaitHandle.WaitTimeout. Only a timeout with a live connection
-                    ' re-sends the station status, so the server gets it at least every idle
-                    ' period.
-                    If (WaitHandle.WaitAny(WaitHandles, timeoutMS) = 258) Then
+                    ' Only a timeout with a live connection re-sends the station status, so the
+                    ' server gets it at least every idle period.
+                    If (WaitHandle.WaitAny(WaitHandles, timeoutMS) = WaitHandle.WaitTimeout) Then
                         If IsConnected Then
                             Me.HandleSetStationStatus()
                         End If

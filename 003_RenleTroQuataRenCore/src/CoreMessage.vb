@@ -58,7 +58,7 @@ Public MustInherit Class CoreMessage
 		Get
 			' Depends on the numeric values of ErrorCode; renumbering its members changes
 			' which codes count here.
-			Return (Me.ErrCode >= 13)
+			Return (Me.ErrCode >= ErrorCode.ServerFault)
 		End Get
 	End Property
 

@@ -171,10 +171,9 @@ Public Class CoreUIClientControl
                         wt = CLIENT_IDLE_TIME_MS
                     End If
                     ' If the wait timed out, poll the service
-                    If (WaitHandle.WaitAny(EventList, wt, False) = 256 + 2) Then
-                        ' 258 (256 + 2) is WaitHandle.WaitTimeout, so the version call runs
-                        ' only when no event woke the wait. The shutdown event in the list
-                        ' ends the wait early.
+                    If (WaitHandle.WaitAny(EventList, wt, False) = WaitHandle.WaitTimeout) Then
+                        ' The version call runs only when no event woke the wait. The shutdown
+                        ' event in the list ends the wait early.
                         If (Me.IsConnected) Then
                             Try
                                 Me.mUIComm.GetVersion()
