@@ -302,8 +302,7 @@ Public Class CoreClientControl
 
     Public Function LogDeactivate(obs As Observation, ByRef reply As CoreResponse) As Boolean
         ' This is sent at once, not through the queue or disk store, so it fails while offline.
-        Dim _result As Boolean = SendObservation(obs, reply)
-        Return _result
+        Return SendObservation(obs, reply)
     End Function
 
     Public Sub SetStationStatus(IsEnabled As Boolean, IsRunning As Boolean)

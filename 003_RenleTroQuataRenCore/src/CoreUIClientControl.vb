@@ -65,8 +65,6 @@ Public Class CoreUIClientControl
     ''' Returns an empty list, never Nothing, when disconnected or when the call fails.
     ''' </summary>
     Public Function GetAllStations() As List(Of StationInfo)
-        Dim Stations As List(Of StationInfo)
-
         Try
             If (Me.IsConnected) Then
                 Return mUIComm.GetAllStations()
@@ -74,8 +72,7 @@ Public Class CoreUIClientControl
         Catch ex As Exception
             ' don't log - too much noise.
         End Try
-        Stations = New List(Of StationInfo)
-        Return Stations
+        Return New List(Of StationInfo)
     End Function
 
 

@@ -300,12 +300,11 @@ Imports RenleTro.RFID.EPCglobal.TDS
     ''' </summary>
     Public Overrides Function ToString() As String
         ' ObsType is written by its enum name, for example ItemMoved, not by its short code.
-        Dim sText As String = String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}, {12})",
+        Return String.Format("{0}, {1}, {2}, {3}, {4}, {5}, {6}, {7}, {8}, {9}, {10}, {11}, {12})",
                                             Me.ObservationTime.ToString, Me.EPCData,
                                             Me.SerializedTID, Me.HN, Me.Location,
                                             Me.Status, Me.StationName, Me.Portal,
                                             Me.Antenna.ToString, Me.ObsType.ToString, Me.UserId,
                                             Me.ErrorCode.ToString, Me.Code1)
-        Return sText
     End Function
 End Class

@@ -106,7 +106,6 @@ Imports RenleTro.RFID.EPCglobal.TDS
     ''' </summary>
     <XmlIgnore> Public ReadOnly Property GTINVal As ULong
         Get
-            Dim sgtin As SGTIN96 = Me.SGTIN96Tag
             Return Nothing
         End Get
     End Property

@@ -80,10 +80,8 @@ Imports System.Runtime.Serialization
     ''' Times that were never set show as DateTime.MinValue.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim value As String =
-            String.Format("{0} - {1}: Online: {2}; LastTx: {3} - {4}; LoggedOn: {5}; LoggedOff: {6}",
+        Return String.Format("{0} - {1}: Online: {2}; LastTx: {3} - {4}; LoggedOn: {5}; LoggedOff: {6}",
                           Name, IPAddress, IsOnLine.ToString, LastTxTime.ToString, LastTransaction,
                           LoggedOn.ToString, LoggedOff.ToString)
-        Return value
     End Function
 End Class
