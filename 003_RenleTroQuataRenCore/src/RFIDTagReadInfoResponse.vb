@@ -10,7 +10,7 @@ Imports RenleTro.RFID.EPCglobal.TDS
     ''' </summary>
     Public Sub New()
         ' RFIDTagReadInfoList stays Nothing here and in the error constructor.
-        ' NumberOfEmployees counts that as 0.
+        ' NumberOfTagReads counts that as 0.
         MyBase.New()
     End Sub
     ''' <summary>
@@ -35,7 +35,7 @@ Imports RenleTro.RFID.EPCglobal.TDS
     ''' <summary>
     ''' Returns the number of tag reads in the list.
     ''' </summary>
-    Public Function NumberOfEmployees() As Integer
+    Public Function NumberOfTagReads() As Integer
         If Me.RFIDTagReadInfoList Is Nothing Then
             Return 0
         Else
