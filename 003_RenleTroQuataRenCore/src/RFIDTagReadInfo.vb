@@ -194,9 +194,9 @@ Imports RenleTro.RFID.EPCglobal.TDS
         ItemBackordered = 14
     End Enum
     ''' <summary>
-    ''' Convert an ObservationType enumeration to it's equivalent 1 or 2 character code
+    ''' Convert an ObservationType enumeration to it's equivalent 1 to 3 character code
     ''' </summary>
-    ''' <returns>1 or 2 character code</returns>
+    ''' <returns>1 to 3 character code</returns>
     Public Shared Function ObservationTypeToCode(ObsType As ObservationType) As String
         ' Codes run from one to three characters; ILE and IUE are three. Unknown and undefined
         ' values give "?".
