@@ -400,7 +400,7 @@ Public Class frmOptions
     ''' <summary>
     ''' This handles btn3, which fills txtDisplacedPath.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btn3.Click
+    Private Sub btn3_Click(sender As Object, e As EventArgs) Handles btn3.Click
         Dim fbd As FolderBrowserDialog = New FolderBrowserDialog() ' open dialogue 
         Dim result As DialogResult = fbd.ShowDialog() ' show the dialogue and wait for user input 
         If result = DialogResult.OK Then
@@ -412,7 +412,7 @@ Public Class frmOptions
     ''' <summary>
     ''' This handles Button1, which fills txtGlobalSuccess.
     ''' </summary>
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         Dim fbd As FolderBrowserDialog = New FolderBrowserDialog() ' open dialogue 
         Dim result As DialogResult = fbd.ShowDialog() ' show the dialogue and wait for user input 
         If result = DialogResult.OK Then

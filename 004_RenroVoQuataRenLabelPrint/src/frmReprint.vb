@@ -66,11 +66,11 @@ Public Class frmReprint
         End If
     End Sub
 
-    Private Sub oskbPassword_Load(sender As Object, e As EventArgs) Handles oskbHN.Load
+    Private Sub oskbHN_Load(sender As Object, e As EventArgs) Handles oskbHN.Load
         oskbHN.PositionKeyboard(Left, Top + Height)
     End Sub
 
-    Private Sub oskbPasswordClick(sender As Object, e As EventArgs) Handles oskbHN.Click
+    Private Sub oskbHN_Click(sender As Object, e As EventArgs) Handles oskbHN.Click
         oskbHN.ShowKeyboard()
     End Sub
 
