@@ -27,7 +27,7 @@ Public Class App
             Dim fnm As String = CType(Configuration.Provider, ConfigurationFileConfigurationProvider(Of AppConfig)).ConfigurationFile
             ' The fff milliseconds in the time stamp keep two set-aside files created in the same
             ' second from sharing a name.
-            Dim newfnm = Path.Combine(Path.GetDirectoryName(fnm), String.Format("{0}-PARSE_ERROR-{1}.config", global.RenroVo.QuataRen.LabelPrint.AppConfig.CONFIG_NAME, Now.ToString("yyyy-MM-dd HH_mm_ss_fff")))
+            Dim newfnm = Path.Combine(Path.GetDirectoryName(fnm), String.Format("{0}-PARSE_ERROR-{1}.config", AppConfig.CONFIG_NAME, Now.ToString("yyyy-MM-dd HH_mm_ss_fff")))
             System.IO.File.Move(fnm, newfnm)
             Configuration = New AppConfig
             Configuration.Initialize()

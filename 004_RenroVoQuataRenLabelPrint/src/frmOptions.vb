@@ -179,7 +179,7 @@ Public Class frmOptions
 
         ' Stored values must lie within the control's range of 2 to 20, or the Value setter
         ' throws.
-        nudMsgTimeOut.Value = CInt(App.Configuration.MessageTimeOut_Seconds)
+        nudMsgTimeOut.Value = App.Configuration.MessageTimeOut_Seconds
 
         ' These two text boxes are not assigned here directly. Only txtCoreEndPointName is checked
         ' in ValidateSettings.
@@ -192,7 +192,7 @@ Public Class frmOptions
         txtSuccessPath.Text = App.Configuration.SuccessFolderFilePath
         txtFailPath.Text = App.Configuration.FailureFolderFilePath
         txtGlobalSuccess.Text = App.Configuration.GlobalSuccessFolderFilePath
-        nudReadTime.Value = CInt(App.Configuration.TimeBetweenReads_Seconds)
+        nudReadTime.Value = App.Configuration.TimeBetweenReads_Seconds
         txtLocation.Text = App.Configuration.Location
     End Sub
 
