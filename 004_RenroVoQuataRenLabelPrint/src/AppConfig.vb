@@ -13,8 +13,8 @@ Public Class AppConfig
     Inherits AppConfiguration
 
     ''' <summary>
-    ''' App uses this name for the file it sets aside after a parse failure. The same text is
-    ''' written out again as a literal in the file name below, so a rename must change both.
+    ''' The settings file is this name plus ".config"; App also uses this name for the file it
+    ''' sets aside after a parse failure.
     ''' </summary>
     Friend Const CONFIG_NAME As String = "RenroVo.QuataRen.LabelPrint"
     Private Const DEFAULT_VERBOSELOGGINGENABLED As Boolean = False
@@ -312,7 +312,7 @@ Public Class AppConfig
         provider.ConfigurationSection = sectionName
         ' The file name must match CONFIG_NAME plus ".config". App relies on this when it renames
         ' a broken file beside it.
-        provider.ConfigurationFile = Path.Combine(Globals.GetCommonAppDataPath, "RenroVo.QuataRen.LabelPrint.config")
+        provider.ConfigurationFile = Path.Combine(Globals.GetCommonAppDataPath, CONFIG_NAME & ".config")
         provider.EncryptionKey = "ENCRYPTION_KEY_PLACEHOLDER"
         provider.PropertiesToEncrypt = ""
 
