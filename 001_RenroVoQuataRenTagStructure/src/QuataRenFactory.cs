@@ -31,13 +31,13 @@ namespace RenroVo.QuataRen.TagStructure
             NonEPCTagFactory.Register(mInstance);
         }
 
+        /// <summary>
+        ///     Test whether AFI is Valid for QuataRen96 tags
+        /// </summary>
+        /// <param name="AFI">Application Family ID to be tested.</param>
+        /// <returns>True if AFI is Valid, otherwise false.</returns>
         public override bool IsValidAFI(byte AFI)
         {
-            /// <summary>
-            ///     Test whether AFI is Valid for QuataRen96 tags
-            /// </summary>
-            /// <param name="AFI">Application Family ID to be tested.</param>
-            /// <returns>True if AFI is Valid, otherwise false.</returns>
             switch (AFI)
             {
                 case 8:
@@ -54,11 +54,11 @@ namespace RenroVo.QuataRen.TagStructure
             }
         }
 
+        /// <summary>Tests whether Uri string is a valid QuataRen-96 tag encoding.</summary>
+        /// <param name="Uri">Uri string to be tested..</param>
+        /// <returns>True is Uri string is a valid QuataRen-96 tag encoding, otherwise false.</returns>
         public override bool IsValidTagEncoding(string Uri)
         {
-            /// <summary>Tests whether Uri string is a valid QuataRen-96 tag encoding.</summary>
-            /// <param name="Uri">Uri string to be tested..</param>
-            /// <returns>True is Uri string is a valid QuataRen-96 tag encoding, otherwise false.</returns>
             return Regex.IsMatch(Uri, QuataRen96.UriRegexPatternTag);
         }
 
@@ -67,19 +67,18 @@ namespace RenroVo.QuataRen.TagStructure
             return Create(-1, Gen2PC, EPCData);
         }
 
+        /// <summary>
+        ///     Create a QuataRen96 EPC Tag from EPC Protocol Control and EPC Data
+        /// </summary>
+        /// <param name="NumBits">Overall number of bits to define the QuataRen96 tag.</param>
+        /// <param name="Gen2PC">EPC Protocol Control ushort.</param>
+        /// <param name="EPCData">ushort array containing the EPC Data (does not include Application Family ID).</param>
+        /// <returns>A new QuataRen96 Tag when valid else a Null pointer.  (This is like the TryParseTagEncodingURI approach without asking for a return bool).</returns>
+        /// <remarks>
+        ///     The NumBits parameter is not checked against the data; the constructor expects the data to match.
+        /// </remarks>
         public override NonEPCTag Create(int NumBits, ushort Gen2PC, ushort[] EPCData)
         {
-            /// <summary>
-            ///     Create a QuataRen96 EPC Tag from EPC Protocol Control and EPC Data
-            /// </summary>
-            /// <param name="NumBits">Overall number of bits to define the QuataRen96 tag.</param>
-            /// <param name="Gen2PC">EPC Protocol Control ushort.</param>
-            /// <param name="EPCData">ushort array containing the EPC Data (does not include Application Family ID).</param>
-            /// <returns>A new QuataRen96 Tag when valid else a Null pointer.  (This is like the TryParseTagEncodingURI approach without asking for a return bool).</returns>
-            /// <remarks>
-            ///     The NumBits parameter is not checked against the data; the constructor expects the data to match.
-            /// </remarks>
-
             if (!QuataRen96.IsValidGen2PC(Gen2PC))
             {
                 return null;
@@ -95,12 +94,12 @@ namespace RenroVo.QuataRen.TagStructure
             }
         }
 
+        /// <summary> Attempt to Parse QuataRen-96 EPC RawURI
+        /// </summary>
+        /// <param name="Uri">String to be parsed.</param>
+        /// <returns>A new QuataRen96 tag when Uri is valid, else throws an exception</returns>
         public override NonEPCTag ParseTagEncodingUri(string Uri)
         {
-            /// <summary> Attempt to Parse QuataRen-96 EPC RawURI
-            /// </summary>
-            /// <param name="Uri">String to be parsed.</param>
-            /// <returns>A new QuataRen96 tag when Uri is valid, else throws an exception</returns>
             return QuataRen96.ParseTagEncodingURI(Uri);
         }
 
@@ -690,11 +689,11 @@ namespace RenroVo.QuataRen.TagStructure
             return AFIToFilterValue(Functions.GetAFIFromPC(Gen2PC));
         }
 
+        /// <summary>Tests the validity of a ushort being the GEN-2 Epc Protocol Control in terms of being applicable to a GS1-QuataRen EPC-encoding.</summary>
+        /// <param name="Gen2PC">The ushort value to test.</param>
+        /// <returns>True if Gen2PC is consistent with NumBits being the desired encoding length, otherwise false.</returns>
         public static bool IsValidGen2PC(ushort Gen2PC)
         {
-            /// <summary>Tests the validity of a ushort being the GEN-2 Epc Protocol Control in terms of being applicable to a GS1-QuataRen EPC-encoding.</summary>
-            /// <param name="Gen2PC">The ushort value to test.</param>
-            /// <returns>True if Gen2PC is consistent with NumBits being the desired encoding length, otherwise false.</returns>
             if (Functions.GetNumWordsFromPC(Gen2PC) != Functions.WordsForNumBits(NumBits))
                 return false; // The requested number of bits is not consistent with the Gen2PC value.
             else if (!Functions.GetNSIToggleBitFromPC(Gen2PC))
@@ -858,7 +857,7 @@ namespace RenroVo.QuataRen.TagStructure
             InitNApexTag(NumBits, Gen2PC, EPCData);
         }
     }
-} // Namespace: QuataRen.TagStructure
+} // Namespace: RenroVo.QuataRen.TagStructure
 
 namespace RenroVo.QuataRen.TagStructure.My
 {
