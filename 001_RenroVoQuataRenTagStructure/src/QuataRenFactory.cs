@@ -304,7 +304,7 @@ namespace RenroVo.QuataRen.TagStructure
 
             set
             {
-                SetEPCField("NapexID", 95, 83, checked((ulong)(int)value));
+                SetEPCField("NapexID", 95, 83, checked((ulong)value));
             }
         }
 
@@ -401,7 +401,7 @@ namespace RenroVo.QuataRen.TagStructure
         {
             get
             {
-                return HN_1.ToString() + HN_2.ToString().PadLeft(10, '0');
+                return HN_1 + HN_2.ToString().PadLeft(10, '0');
 
             }
 
@@ -478,8 +478,7 @@ namespace RenroVo.QuataRen.TagStructure
             // Otherwise look at raw data making sure all fields have valid attributes
             // (This emulates a TryParse for EPC object created directly from the class
             // constructor and having raw data that would be otherwise illegal.)
-            bool IsValidFlag = true; // Assume True
-            IsValidFlag = IsEPCFieldInRange("NapexID", 95, 83, (ulong)NapexID.NapexID, (ulong)NapexID.NapexID);
+            bool IsValidFlag = IsEPCFieldInRange("NapexID", 95, 83, (ulong)NapexID.NapexID, (ulong)NapexID.NapexID);
             if (IsValidFlag)
             {
                 IsValidFlag = IsEPCFieldInRange("TagType", 82, 76, (ulong)MinTagType, (ulong)MaxTagType);
