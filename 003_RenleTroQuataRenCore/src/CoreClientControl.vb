@@ -113,13 +113,17 @@ Public Class CoreClientControl
         MyBase.New()
         Init(EndPointName, SerialNumber)
         mRemoteUri = RemoteUri
+        mCoreClient = NewCoreClient()
+    End Sub
+
+    Private Function NewCoreClient() As CoreClient
         ' A blank URI leaves the address to the endpoint configuration.
         If String.IsNullOrWhiteSpace(mRemoteUri) Then
-            mCoreClient = New CoreClient(mInstance, mEPName)
+            Return New CoreClient(mInstance, mEPName)
         Else
-            mCoreClient = New CoreClient(mInstance, mEPName, RemoteUri)
+            Return New CoreClient(mInstance, mEPName, mRemoteUri)
         End If
-    End Sub
+    End Function
 
     Public Sub Restart(EndPointName As String, RemoteUri As String, SerialNumber As String)
         mEPName = EndPointName
@@ -353,7 +357,7 @@ Public Class CoreClientControl
                         RaiseEvent ConnectionStatusChanged(Me, False)
                         ' CloseComm leaves mCoreClient as Nothing, so a new client must exist
                         ' before anything locks on it or calls it.
-                        mCoreClient = If(String.IsNullOrWhiteSpace(mRemoteUri), New CoreClient(mInstance, mEPName), New CoreClient(mInstance, mEPName, mRemoteUri))
+                        mCoreClient = NewCoreClient()
                         ConnectStopWatch = Stopwatch.StartNew()
                     End If
 
